@@ -315,6 +315,13 @@ Public Class frmInitLCICPort
     Private Const cLastPortConfig_txt As String = "LastPortConfig.txt"
 
     ''' <summary>
+    ''' The name the programs call.
+    ''' </summary>
+    Public Function Get_Port_NumberFromFile() As Integer
+        Return Get_Port_NumberFromFile2()
+    End Function
+
+    ''' <summary>
     ''' Restores the remembered port from LastPortConfig.txt, four lines as written by
     ''' Save_LastPort_Config: the "LastPortsConfigLCIC-WIM" header, the full device description,
     ''' "EndLastPortsNumberConfig", and "RS485StartBaudrate:&lt;rate&gt;". Any mismatch deletes
@@ -820,6 +827,10 @@ next_iteration6:
 
     Private Sub btnUserAction_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUserAction.Click
         UserAction()
+    End Sub
+
+    Private Sub MenuExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuExit.Click
+        Me.Close()
     End Sub
 
     Private Sub chkManualPortSelection_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkManualPortSelection.CheckedChanged
@@ -1338,7 +1349,7 @@ next_iteration6:
                 MenuBR115200.Checked = True
             Case Else
                 MenuBR115200.Checked = True
-                iBaudRateCur = 115200
+                iBaudrateMenu = 115200
         End Select
         iBaudRateCur = iBaudrateMenu
     End Sub
@@ -1444,7 +1455,7 @@ next_iteration6:
         Dim iFlags As UInt32 = CUInt(iIdx)
         ErrNum = 0
         Dim i As Integer
-        For i = 1 To iPort_List_Curr_Max
+        For i = 0 To iPort_List_Curr_Max
             sPort_List_Prev(i) = sPort_List_Curr(i)
         Next i
         iPort_List_Prev_Max = iPort_List_Curr_Max
@@ -1493,7 +1504,7 @@ next_iteration6:
     Public Sub btnStart___Click()
         ManualSelectedPort_flag = True
         btnStart.Enabled = False
-        MenuBaudRate.Enabled = False
+        MenuTools.Enabled = False
         gSelectedPort = ManualSelectedPort
 
         Flag_Port_already_selected = True
@@ -1522,7 +1533,7 @@ next_iteration6:
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTest.Click
         Me.Port_LIST.SetSelected(2, True)
         Me.Port_LIST.Refresh()
     End Sub
