@@ -123,6 +123,10 @@ Public Class FrmDataLoggerParameters
         ' Any shown error blocks the save.
         If LbLErr_Msg.Text <> "" Then Exit Sub
 
+        ' Cleared first so a failed order check leaves editing validation active.
+        printableStartTime = 0
+        If Is_printable() = False Then Exit Sub
+
         Master_M_Form.TxtGraphMaxWgt_Text = TxtGraphMaxWgt.Text
         Master_M_Form.TxtGraphMinWgt_Text = TxtGraphMinWgt.Text
         Master_M_Form.TxtSamplingRate_sec_Text = TxtWgtSamplingRate_sec.Text
@@ -139,10 +143,6 @@ Public Class FrmDataLoggerParameters
             Master_M_Form.iSelectedRange = 3
         Else : Call DoStop()
         End If
-
-        ' Cleared first so a failed order check leaves editing validation active.
-        printableStartTime = 0
-        If Is_printable() = False Then Exit Sub
 
         ' Marks the save start. Edits that follow are not validated until TimerDL clears it 5000
         ' ms later.
@@ -287,7 +287,6 @@ Public Class FrmDataLoggerParameters
     End Sub
 
     Private Sub RB_Log_ALL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_ALL.Click
-        Master_M_Form.iSelectedRange = 3
         Show_Hide_Log_Wgt_limits(False)
         Call Do_btnSave2fileDLconfig_Enabled(True)
         ' A sampling-rate box painted yellow keeps its error when switching to "No".
@@ -297,7 +296,6 @@ Public Class FrmDataLoggerParameters
     End Sub
 
     Private Sub RB_Log_IN_Click2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_IN.Click
-        Master_M_Form.iSelectedRange = 1
         Show_Hide_Log_Wgt_limits(True)
 
         Flag_RB_LOG2 = True
@@ -308,7 +306,6 @@ Public Class FrmDataLoggerParameters
 
     Private Sub RB_Log_OUT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_OUT.Click
         Flag_RB_LOG2 = True
-        Master_M_Form.iSelectedRange = 2
         Show_Hide_Log_Wgt_limits(True)
 
         TimerDDLL.Enabled = True
@@ -510,7 +507,7 @@ Public Class FrmDataLoggerParameters
 
     ''' <summary>
     ''' The form is never closed. Cancel ends as True and the form is hidden, so the same instance
-    ''' and its values are reused on the next open.
+    ''' and its values are reused on the next open; 'No' on the error prompt keeps it shown.
     ''' </summary>
     Private Sub FrmDataLoggerParameters_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim r As DialogResult
@@ -544,6 +541,8 @@ Public Class FrmDataLoggerParameters
                     e.Cancel = True
                     mSender.Focus()
                     SomeDataLoggerParam_incorrect = True
+                    Master_M_Form.FlagDataLoggerParameters_Closing2 = False
+                    Exit Sub
 
                 Else
                     Call DoStop()

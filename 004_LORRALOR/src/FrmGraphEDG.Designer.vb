@@ -644,6 +644,7 @@ Partial Class frmGraph
         Me.LbLNextSample.AutoSize = True
         Me.LbLNextSample.BackColor = System.Drawing.SystemColors.Control
         Me.LbLNextSample.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LbLNextSample.UseCompatibleTextRendering = True
         Me.LbLNextSample.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
         Me.LbLNextSample.Location = New System.Drawing.Point(80, 408)
         Me.LbLNextSample.Name = "LbLNextSample"
@@ -696,6 +697,7 @@ Partial Class frmGraph
         Me.LbLLast_sampleValue.AutoSize = True
         Me.LbLLast_sampleValue.BackColor = System.Drawing.Color.White
         Me.LbLLast_sampleValue.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LbLLast_sampleValue.UseCompatibleTextRendering = True
         Me.LbLLast_sampleValue.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
         Me.LbLLast_sampleValue.Location = New System.Drawing.Point(623, 405)
         Me.LbLLast_sampleValue.Name = "LbLLast_sampleValue"
@@ -710,6 +712,7 @@ Partial Class frmGraph
         Me.LbLLast_sampleUnit.AutoSize = True
         Me.LbLLast_sampleUnit.BackColor = System.Drawing.Color.White
         Me.LbLLast_sampleUnit.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LbLLast_sampleUnit.UseCompatibleTextRendering = True
         Me.LbLLast_sampleUnit.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
         Me.LbLLast_sampleUnit.Location = New System.Drawing.Point(693, 405)
         Me.LbLLast_sampleUnit.Name = "LbLLast_sampleUnit"
@@ -738,6 +741,7 @@ Partial Class frmGraph
         Me.LbLLast_sample.AutoSize = True
         Me.LbLLast_sample.BackColor = System.Drawing.Color.White
         Me.LbLLast_sample.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.LbLLast_sample.UseCompatibleTextRendering = True
         Me.LbLLast_sample.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(177, Byte))
         Me.LbLLast_sample.Location = New System.Drawing.Point(460, 397)
         Me.LbLLast_sample.Name = "LbLLast_sample"

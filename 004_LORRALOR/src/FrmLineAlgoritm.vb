@@ -67,7 +67,7 @@ Partial Public Class FrmLineAlgoritm
         Try
             dY = (fFastModeWgt_Max - fFastModeWgt_Threshold) / 100
 
-            For i = 1 To 100
+            For i = 0 To 100
                 fWgt_Sum(i) = 0
                 fWgt_N(i) = 0
             Next i

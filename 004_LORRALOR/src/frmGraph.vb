@@ -781,7 +781,7 @@ Public Class frmGraph
     End Sub
     Private Sub BtnCopyLogFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCopyLogFile.Click
 
-        ' Only incremented here. The button stays disabled after the flash ends.
+        ' Only incremented here. The main window copies the log and enables the button again.
         CopyLogFileCounter += 1
         BtnCopyLogFile.Enabled = False
         ' ================================
@@ -814,7 +814,8 @@ Public Class frmGraph
         End If
     End Sub
     Public Sub Locate_Down_param()
-        LbLWgtSamplingRate.Top = TxtMinTime.Top + TxtMinTime.Height + 5
+        ' TxtMaxTime shares TxtMinTime's row; Mono does not move the hidden TxtMinTime on resize.
+        LbLWgtSamplingRate.Top = TxtMaxTime.Top + TxtMaxTime.Height + 5
         LbLNextSample.Top = LbLWgtSamplingRate.Top + LbLWgtSamplingRate.Height + 5
         LbLLast_sample.Top = LbLNextSample.Top
         Me.LbLLast_sampleValue.Top = LbLNextSample.Top

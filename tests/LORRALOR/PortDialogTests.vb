@@ -46,7 +46,7 @@ Public Class PortDialogTests
     End Sub
 
     ''' <summary>The objects in the order OnCreateMainForm makes them; Show runs the start.</summary>
-    Private Shared Function NewProgram() As FrmDataLogger
+    Friend Shared Function NewProgram() As FrmDataLogger
         Master_M_Form = New FrmDataLogger
         F_SEL_PRT = New frmInitLCICPort
         Return Master_M_Form
@@ -79,7 +79,7 @@ Public Class PortDialogTests
         Process.Start("sh", "-c ""ln -sfn /proc/self/root$(readlink COM" & n & ") COM" & n & """").WaitForExit()
     End Sub
 
-    Private Shared Sub SaveConfig(ByVal sPort As String, ByVal iBaud As Integer)
+    Friend Shared Sub SaveConfig(ByVal sPort As String, ByVal iBaud As Integer)
         File.WriteAllText(cSaved, "LastPortsConfigLCIC-WIM" & vbCrLf & sPort & vbCrLf & "EndLastPortsNumberConfig" & vbCrLf & "RS485StartBaudrate:" & iBaud & vbCrLf)
     End Sub
 
