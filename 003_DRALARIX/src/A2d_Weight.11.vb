@@ -132,7 +132,7 @@ Partial Public Class A2d_Weight
             '===============================================================================
             ' Chan 1 reg 800  ( Float  ) 'LeftWgt
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 1, 800), LBLWork, Resolution_Format, sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 1, 800), LBLWork, Resolution_Format, sNext, "100")
             ' LBLWork carries the reply already formatted with the given format string. Both the
             ' text box and the field are taken from it.
             Frm_Simulator.txtLeft_Weight.Text = LBLWork.Text
@@ -141,49 +141,49 @@ Partial Public Class A2d_Weight
             '===============================================================================
             ' Chan 2 reg 800   (Float  ) 'RightWgt
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 2, 800), LBLWork, Resolution_Format, sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 2, 800), LBLWork, Resolution_Format, sNext, "100")
             Frm_Simulator.txtRight_Weight.Text = LBLWork.Text
             Frm_Simulator.txtRight_Weight.BackColor = Color.White
             fRight_Weight = CSng(LBLWork.Text)
             '===============================================================================
             ' Chan 1 reg 801 (Int) 'iLeftLeftTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 1, 801), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 1, 801), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtLeftLeftTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtLeftLeftTimeMs.BackColor = Color.White
             iLeftLeftTimeMs = CInt(LBLWork.Text)
             '===============================================================================
             ' Chan 2 reg 801 (Int) 'iRightLeftTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 2, 801), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 2, 801), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtRightLeftTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtRightLeftTimeMs.BackColor = Color.White
             iRightLeftTimeMs = CInt(LBLWork.Text)
             '===============================================================================
             ' Chan 1 reg 802 (Int) 'iLeftMidTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 1, 802), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 1, 802), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtLeftMidTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtLeftMidTimeMs.BackColor = Color.White
             iLeftMidTimeMs = CInt(LBLWork.Text)
             '===============================================================================
             ' Chan 2 reg 802 (Int) 'iRightMidTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 2, 802), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 2, 802), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtRightMidTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtRightMidTimeMs.BackColor = Color.White
             iRightMidTimeMs = CInt(LBLWork.Text)
             '===============================================================================
             ' Chan 1 reg 803 (Int) 'iLeftRightTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 1, 803), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 1, 803), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtLeftRightTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtLeftRightTimeMs.BackColor = Color.White
             iLeftRightTimeMs = CInt(LBLWork.Text)
             '===============================================================================
             ' Chan 2 reg 803 (Int) 'iRightRightTimeMs
             '===============================================================================
-            Me.Read_ELRELIO_WIM(getRW_SimAddr("R", 2, 803), LBLWork, "0", sNext, "100")
+            Me.Read_LCIC_WIM(getRW_SimAddr("R", 2, 803), LBLWork, "0", sNext, "100")
             Frm_Simulator.txtRightRightTimeMs.Text = LBLWork.Text
             Frm_Simulator.txtRightRightTimeMs.BackColor = Color.White
             iRightRightTimeMs = CInt(LBLWork.Text)

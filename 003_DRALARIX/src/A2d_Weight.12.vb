@@ -120,6 +120,29 @@ Partial Public Class A2d_Weight
     End Function
 
     ''' <summary>
+    ''' Status poll "&": the reply "&<wheel count> <weight code> <error code> <LED state>" CR fills
+    ''' iLastWheelCode, iLastWgtCode, iLastErrorCode and iFlag_Main_LED. Returns 0 on success, -1 on
+    ''' a reply of another form and -2 on an exception.
+    ''' </summary>
+    Public Function get_i_LAWE_Flag_Main_LED() As Integer
+        Try
+            m_CommPort.WriteCOM("&")
+            Delay(10)
+            Dim iBytesFromCOM As Integer = m_CommPort.ReadCOM(30)
+            Dim STemp As String = m_CommPort.InputStreamString.Substring(0, iBytesFromCOM)
+            Dim sF() As String = STemp.Split(ControlChars.Cr)(0).TrimStart("&"c).Split(" "c)
+            If STemp.StartsWith("&") And sF.Length = 4 Then
+                iLastWheelCode = CInt(sF(0)) : iLastWgtCode = CInt(sF(1)) : iLastErrorCode = CInt(sF(2)) : iFlag_Main_LED = CInt(sF(3))
+                Return 0
+            End If
+        Catch ex As Exception
+            Print_Log_A2D_Wgt("get_i_LAWE_Flag_Main_LED() ex " + ex.Message)
+            Return -2
+        End Try
+        Return -1
+    End Function
+
+    ''' <summary>
     ''' Bit 0 is set when the left weight is at or below its threshold, and bit 1 when the right one
     ''' is, so 3 means both. Example: left 40 against 50 and right 300 against 50 returns 1. The LED
     ''' text must parse as a number or the conversion throws.
@@ -625,7 +648,7 @@ Partial Public Class A2d_Weight
                                  MessageBoxDefaultButton.Button1)
         ' Yes only returns to the caller; No ends the application.
         If result = DialogResult.Yes Then
-            If Is_ELRELIO_Port(m_CommPort.Port) Then
+            If Is_LCIC_Port(m_CommPort.Port) Then
             End If
 
         Else

@@ -178,8 +178,8 @@ Partial Public Class A2d_Weight : Inherits System.Windows.Forms.Form
         End_Reading_Flag = False
         Activated_form_Flag = False
         Flag_Ready = False
-        m_IsELRELIOFound = False
-        m_ELRELIOPort = 0
+        m_IsLCICFound = False
+        m_LCICPort = 0
         ' Changing this without resizing Serial_Number lets a port index run past the array.
         cMaxNumberOfPorts = 255
         RealMaxNumberOfPorts = 255

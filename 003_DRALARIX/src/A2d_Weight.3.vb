@@ -240,7 +240,7 @@ Partial Public Class A2d_Weight
     Public Function GetAutoDateTimeName(ByVal TodayDate As Date) As String
         Dim sDateLong As String = Date.Now.ToLongDateString
         Dim sFileName As String
-        sDateLong = Day(Date.Now) & "_" _
+        sDateLong = DateAndTime.Day(Date.Now) & "_" _
                      & Month3(Date.Now.Month) & "_" _
                      & Date.Now.Year
         sFileName = Format(Date.Now.Hour, "00") & "_" _

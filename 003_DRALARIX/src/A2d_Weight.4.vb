@@ -2,8 +2,6 @@ Option Strict Off
 Partial Public Class A2d_Weight
     Inherits System.Windows.Forms.Form
 
-    Const ciTruckStatusReady As Integer = &HF
-
     Private Sub GetFinalStrain(ByVal sngStrain As Single, ByVal StartDecimal As Byte, ByVal FinalDecimal As Byte, ByVal strFinalResolution As String, ByVal lastDigits As String, ByVal NewFormat As String, ByRef strFinalStrain As String)
         Dim IntDiff As String, NewStrain1 As Single, PluNewStrain3 As Single, PluNewStrain4 As Single
         Dim DiffPluNewStrain3 As Single, DiffMinusNewStrain4 As Single, IntNewStrain1 As String, Last_Digit_Int1 As Byte

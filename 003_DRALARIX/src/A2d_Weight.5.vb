@@ -4,16 +4,7 @@ Partial Public Class A2d_Weight
     Private Const ciMainLed_Axle_Accepted As Integer = 73
     Private Const ciTruckStatusStop As Integer = 22
 
-    ''' <summary>
-    ''' Register numbers, passed to getRAddr together with a channel number.
-    ''' </summary>
-    Private Const ciA330_MaxZeroShift As Int32 = 330
     Private Const cD_MaxZeroShift As String = "500"
-
-    Private Const ciA315_SpeedFormat As Int32 = 315
-    Private Const ciA23_Filter1 As Int32 = 23
-
-    Private Const ciA42_WIM_THRESHOLD_N As Int32 = 42
 
     ''' <summary>
     ''' Text of the lowest Double value in seven-digit scientific notation. Read_LCIC_WIM3 marks a

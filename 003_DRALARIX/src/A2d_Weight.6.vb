@@ -724,8 +724,6 @@ again:
     End Sub
 
 
-    Const cMaxLoadApplied As Single = 150000
-
     ''' <summary>
     ''' Adds one menu item per checked address among the 64 list entries. Labels are 1-based, so
     ''' entry 0 shows "RS485-&gt;1". MenuItem64 needs indexes 0 to 63.

@@ -287,7 +287,7 @@ Send_AGAIN_x:
         ' replies are replaced below. A reply of 0 ends the read, and at most four registers are
         ' read.
         Do Until (sTmp = 0) Or (i > 3)
-            Read_LCIC_WIM3(iCalib_SerialNumberR.item(i), CStr(1066 + i), LBLWork, "0", sR)
+            Read_LCIC_WIM3(iCalib_SerialNumberR(i), CStr(1066 + i), LBLWork, "0", sR)
             sTmp = sR
             If IsNumeric2(sR) Then
                 db = CDbl(sR)

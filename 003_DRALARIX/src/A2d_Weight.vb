@@ -14,7 +14,7 @@ Partial Public Class A2d_Weight
     ''' these fields moves its handlers from the old control to the new one.
     ''' </summary>
     Friend WithEvents CMenuReject As System.Windows.Forms.MenuItem
-    Friend WithEvents clstPorts As System.Windows.Forms.CheckedListBox
+    Public WithEvents clstPorts As System.Windows.Forms.CheckedListBox
     Friend WithEvents LbLSerialNumberD As System.Windows.Forms.Label
     Friend WithEvents GrHuntingControl As System.Windows.Forms.GroupBox
     Friend WithEvents btnStop As NineRays.Win.Widgets.MultimediaButton
@@ -65,6 +65,7 @@ Partial Public Class A2d_Weight
     '*******************  My_FirstClick_StartButton01
     '------------------------------------------------
     Dim Flag_CTRL_B_Show_LAW As Boolean
+    Dim Flag_Sulamit As Boolean
 
     Dim Start_Me_text As String                 'MyNewStartClick05
 
@@ -202,7 +203,7 @@ Partial Public Class A2d_Weight
     Friend Const csStartStatic As String = "ACCEPT"
     Friend Const csStatic As String = "(Static)"
     Friend Const csDynamic As String = "(Dynamic)"
-    Friend sDynamicOrStatic As String
+    Public sDynamicOrStatic As String
 
     Dim sFlag_DynamicOrStatic_Mode As String
 
@@ -535,7 +536,7 @@ Partial Public Class A2d_Weight
     Dim New_Ziro_Flag As Boolean
 
     Dim stctxtMinWgtIN_Text As Single
-    Friend MenuItem64() As MenuItem
+    Public MenuItem64() As MenuItem
 
     Dim DTStartTime As DateTime
     Dim dtlStartTime As Long
@@ -730,7 +731,7 @@ Partial Public Class A2d_Weight
 
     Dim m_IsLCICFound As Boolean
     ' LCIC working port number
-    Friend m_LCICPort As Integer
+    Public m_LCICPort As Integer
     Public cMaxNumberOfPorts As Integer
     Public RealMaxNumberOfPorts As Integer
     Dim NumDevs As Integer

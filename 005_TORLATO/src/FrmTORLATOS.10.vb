@@ -123,7 +123,7 @@ Partial Public Class FrmTORLATOS
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub If_fParam_is_New_Then_Save_to_Board4(ByVal txtBox As TextBox, ByVal fOld_param As Single, ByVal W_Command As String, ByVal pbProgressBAR As ProgressBar)
+    Public Sub If_fParam_is_New_Then_Save_to_Board4(ByVal txtBox As TextBox, ByVal fOld_param As Single, ByVal W_Command As String, ByVal pbProgressBAR As System.Windows.Forms.ProgressBar)
         Dim fParam As Single
         Dim fNewParam As Single
         Dim sReadAfterSAVE As String

@@ -397,12 +397,12 @@ Partial Public Class FrmTORLATOS
         ParamLockPW.Update_PW_Timeout()
     End Sub
 
-    Private Sub GrPortName_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub GrPortName_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GrPortName.MouseMove
         Cursor_Xb = e.X
         Cursor_Yb = e.Y
     End Sub
 
-    Private Sub GrPortName_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub GrPortName_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrPortName.MouseLeave
         ' -1 in both fields marks the cursor as outside the port-name group.
         Cursor_Xb = -1
         Cursor_Yb = -1

@@ -11,7 +11,6 @@ Partial Public Class FrmTORLATOS
 
 #Region " Consts and Vars"
 
-    Private Const cW20_SamplingRate As String = "W20" & vbCr
 
 #End Region ' Consts and Vars
 

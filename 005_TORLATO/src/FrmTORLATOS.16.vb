@@ -9,10 +9,6 @@ Imports System.Threading.Thread
 Partial Public Class FrmTORLATOS
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Read command for the RS-485 address; W301 writes it.
-    ''' </summary>
-    Const cR_RS485_address = "R301" & vbCr
 
 
     Private Sub Show_Outputs_Status()

@@ -4,10 +4,6 @@ Imports NineRays.Win.Widgets
 
 Partial Public Class FrmTORLATOS
     Inherits System.Windows.Forms.Form
-    ''' <summary>
-    ''' Eight nines stay on the LED until the first weight reading replaces them.
-    ''' </summary>
-    Friend Const StartWeight$ = "99999999"
 
     ''' <summary>
     ''' Runs the whole start-up once: hides the form behind the splash, finds a controller port,
@@ -254,6 +250,8 @@ Loop_All_PORTS:
                 Dim frm As FrmSelectChannel = New FrmSelectChannel
                 frm.Text = Messages.sFrmSelectChannel
                 frm.ShowDialog()
+                ' Mono leaves the other windows disabled when a modal dialog hides itself instead of closing.
+                Me.Enabled = True : zast.Enabled = True
                 frm.BringToFront()
                 giCurChan = frm.SelectedChannel
                 iFlag_Channel_Changed = giCurChan

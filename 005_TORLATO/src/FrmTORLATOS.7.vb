@@ -230,6 +230,7 @@ SendVcommand:
                 ' A reply shorter than 15 characters makes Substring throw. It is not a timeout,
                 ' so the handler closes the port and returns False.
                 Dim sCardVer As String = sCard_version.Substring(iFlag + 1, 5)
+                s4CH_BoardVersionPoint = sCard_version.Substring(iFlag)
                 If IsNumeric2(sCardVer) Then
                     fCard_version = CSng(sCardVer)
                     ' For example, "1.234" gives fCard_version 1.234 and iCard_version_EX 1234. A
@@ -471,7 +472,7 @@ SendVcommand:
         Dim bErr2 As Boolean
         Dim sErrMess As String
         Dim sCom, sReply As String
-        bErr1 = Read_LCIC_WIM(getRAddr(23), txtFilter1, "0", sCom, "50")
+        Read_LCIC_WIM(getRAddr(23), txtFilter1, "0", sCom, "50")
         ' bErr1 is replaced by the Read_Filters_Test result, so only that result decides the
         ' filter error message.
         bErr1 = Read_Filters_Test(iFilter1, 2, 1000, sCom)
@@ -494,16 +495,16 @@ SendVcommand:
                 lblErrMessage.Text = ""
             End If
         End If
-        bErr1 = Read_LCIC_WIM("R303" & vbCr, txtAverZeroTime_ms, "0", sCom, "500")
+        Read_LCIC_WIM("R303" & vbCr, txtAverZeroTime_ms, "0", sCom, "500")
         Dim bErr21 As Boolean = False
         ' bErr21 collects non-numeric results from the three time reads, so the user sees a single
         ' message box.
         If IsNumeric2(txtAverZeroTime_ms.Text) Then fAverZeroTime_ms = Convert.ToSingle(txtAverZeroTime_ms.Text) Else bErr21 = True
 
-        bErr1 = Read_LCIC_WIM("R323" & vbCr, txtInput3_ZT_sec, "0", sCom, "5")
+        Read_LCIC_WIM("R323" & vbCr, txtInput3_ZT_sec, "0", sCom, "5")
         If IsNumeric2(txtInput3_ZT_sec.Text) Then fInput3_ZT_ms = Convert.ToSingle(txtInput3_ZT_sec.Text) Else bErr21 = True
 
-        bErr1 = Read_LCIC_WIM("R304" & vbCr, txtResetInp4Time, "0", sCom, "5")
+        Read_LCIC_WIM("R304" & vbCr, txtResetInp4Time, "0", sCom, "5")
         Try
             ' A non-numeric value calls DoStop here and also sets bErr21 below.
             fResetInp4Time = Convert.ToSingle(txtResetInp4Time.Text)

@@ -137,7 +137,7 @@ Partial Public Class FrmTORLATOS
     Friend WithEvents LBLThreshold_In_CW As System.Windows.Forms.Label
     Friend WithEvents Cbx_Unit As System.Windows.Forms.ComboBox
     Friend WithEvents LBLWork As System.Windows.Forms.Label
-    Friend WithEvents clstPorts As System.Windows.Forms.CheckedListBox
+    Public WithEvents clstPorts As System.Windows.Forms.CheckedListBox
     Friend WithEvents txtOpticSensorTimeout As System.Windows.Forms.TextBox
     Friend WithEvents CM_Lang As System.Windows.Forms.MenuItem
     Friend WithEvents LbLUnit As System.Windows.Forms.Label
@@ -521,7 +521,7 @@ Partial Public Class FrmTORLATOS
     Private sA2DFile As String
     Private iA2DFile As Integer
 
-    Friend MenuItem64() As System.Windows.Forms.MenuItem
+    Public MenuItem64() As System.Windows.Forms.MenuItem
 	Private sCommand_n_Result As String
 	Private iCommand_n_Result As Integer
 	Public iTotalNumber_of_RS485_Adresses As Integer
