@@ -1,6 +1,9 @@
 Imports System.IO
 Imports System.Threading
 
+' The programs share globals (Master_M_Form, the port), so no two tests run at once.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Test helper: runs the controller stand-in (stubs/LCIC4CH) behind a pseudo-terminal link
 ''' COM&lt;n&gt; in the current folder, as socat does for the programs, with a load file the test writes.
