@@ -535,7 +535,7 @@ Partial Public Class A2d_Weight
         Dim fTotalRight As Single = 0
         Dim iTotalAxleGroupErrStatus As Integer = 0
 
-        Dim sAverSpeedRound As String
+        Dim sAverSpeedRound As Single
 
         Try
 
@@ -576,6 +576,8 @@ Partial Public Class A2d_Weight
                     Stop
                 End If
                 '****************** end Right ********************
+                ' The total row's speed is the mean of the axle speeds.
+                sAverSpeedRound += CSng(fAxleSpeedLAverR(iAxleIdx)) / (NewAxleCounter - 1)
 
                 sTmp  = LbLAxleErrorLR(iAxleIdx).Text
                 If IsNumeric2(sTmp) Then
@@ -819,6 +821,31 @@ Partial Public Class A2d_Weight
             Frm_TruckSummary.BringToFront()
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Opens a "Truck Report" window in the first free slot of openPrintReports (its Tag) with the
+    ''' car's result: the summary, then one line per axle row and the total row with the axle's
+    ''' left and right weight / %, total, speed and error code.
+    ''' </summary>
+    Public Sub Open_Print_Report()
+        Dim iSlot As Integer = Array.FindIndex(openPrintReports, AddressOf String.IsNullOrEmpty)
+        Dim frmReport As New FrmPrintReport
+        Dim sReport As String = Frm_TruckSummary.LbLTrSumName.Text & vbCrLf & vbCrLf
+        Dim iAxle As Integer
+        With Frm_TruckSummary
+            sReport &= .LbLCapID.Text & " " & .LbLTrSumID.Text & vbCrLf & .LbLCapDate.Text & " " & .LbLTrSumDate.Text & vbCrLf
+            sReport &= .LbLCapWeight.Text & " " & .LbLTrSumWeight.Text.Trim & " " & Cbx_Unit.Text & vbCrLf & .LbLCapLeft.Text & " " & .LbLTrSumLeft.Text.Trim & vbCrLf
+            sReport &= .LbLCapRight.Text & " " & .LbLTrSumRight.Text.Trim & vbCrLf & .LbLCapSpeed.Text & " " & .LbLTrSumSpeed.Text.Trim & sSpeed_Unit_xxxh & vbCrLf & vbCrLf
+        End With
+        sReport &= "Axle" & ("Left " & Cbx_Unit.Text & " / %").PadLeft(16) & ("Right " & Cbx_Unit.Text & " / %").PadLeft(16) & "Total".PadLeft(10) & "Speed".PadLeft(7) & " Err" & vbCrLf
+        For iAxle = 1 To NewAxleCounter
+            sReport &= LbLAxleSerNumLR(iAxle).Text & LbLAxleLeft2(iAxle).Text & LbLAxleRight(iAxle).Text & fAxleWeightLplusR(iAxle) & fAxleSpeedLAverR(iAxle) & LbLAxleErrorLR(iAxle).Text & vbCrLf
+        Next
+        openPrintReports(iSlot) = txtTruckID.Text
+        frmReport.Tag = iSlot
+        frmReport.txtResults.Text = sReport
+        frmReport.Show()
     End Sub
 
     Public Function IsTruckIdValid(ByVal truckID As String) As String

@@ -229,11 +229,10 @@ Partial Public Class A2d_Weight
                 If iPos >= 0 Then
                     iPos1 = sReadString.IndexOf(vbCr)
                     If iPos1 > 10 Then
-                        ' The version is read from the fixed offset 9 up to the first CR,
-                        ' regardless of where the version tag was found. If the CR is at 14,
-                        ' characters 9 to 13 are taken.
-                        sVer_Str = sReadString.Substring(9, iPos1 - 9)
-                        Me.Text = "ELRELIO-4CH-CAR-HUNTER-V1.06, Controller-Version " & sVer_Str
+                        ' The version runs from offset 9 of the version tag up to the first CR:
+                        ' "LCIC-4CH-V3.128" CR gives "V3.128".
+                        sVer_Str = sReadString.Substring(iPos + 9, iPos1 - iPos - 9)
+                        Me.Text = cAppName & "-V1.06, Controller-Version " & sVer_Str
                     Else
                         Stop
                     End If

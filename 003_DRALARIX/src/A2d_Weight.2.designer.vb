@@ -1044,6 +1044,7 @@ Partial Public Class A2d_Weight
         Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.Menu = Me.MainMenu1
+        Me.ContextMenu = Me.ContextMenuSelectAddress
         Me.Name = "A2d_Weight"
         Me.Text = "ELRELIO-4CH-TRUCK-HUNTER"
         Me.GrCurrentReading.ResumeLayout(False)

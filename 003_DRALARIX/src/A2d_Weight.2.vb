@@ -42,6 +42,8 @@ Partial Public Class A2d_Weight : Inherits System.Windows.Forms.Form
         Flag_Do_Zero = 0
         iFlag_Truck_Status = 0
         Flag_Sulamit = True
+        ' The clock of GetTickCount_Ext starts here: a Stop is refused only within 5 s of an axle.
+        L_StartDate = Now
         iLoopCounter = 0L
         Flag_Data_lost0 = False
         Flag_Data_lost = False

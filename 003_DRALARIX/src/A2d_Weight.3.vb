@@ -6,6 +6,9 @@ Partial Public Class A2d_Weight
     Inherits System.Windows.Forms.Form
 
     Private Sub A2d_Weight_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+        ' The setup runs once: the port dialog and the summary window give the form back its focus
+        ' while it runs.
+        RemoveHandler Me.Activated, AddressOf A2d_Weight_Activated
         InitActivated()
     End Sub
     Private Sub InitActivated()

@@ -405,7 +405,7 @@ Partial Public Class A2d_Weight
                 sMain_message = ""
             End If
 
-            dlgResult = DialogResult.No
+            dlgResult = MessageBox.Show("The controller is in " & XXX_mode & ". Take it out of this mode?" & vbCrLf & sMain_message & vbCrLf & sPromptNote, "Attention!!!", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
             If dlgResult = DialogResult.Yes Then
 

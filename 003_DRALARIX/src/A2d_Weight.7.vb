@@ -18,6 +18,8 @@ Partial Public Class A2d_Weight
         Dim iAddress As Integer
         ' Address changes are ignored while the suspend/resume button shows "Resume".
         If btnSuspendResume.Text = csResume Then Exit Sub
+        ' The main loop pauses while this talks to the controllers: its waits let the loop's timer run.
+        TimerMainLoop.Enabled = False
 
         Try
             ' Menu item index is address minus 1. The active address's item is kept disabled and
@@ -66,6 +68,8 @@ Partial Public Class A2d_Weight
                 MenuItem64(iFirstRS485Address - 1).Enabled = False
                 MenuItem64(iFirstRS485Address - 1).Checked = Not MenuItem64(iFirstRS485Address - 1).Enabled
                 iPrev_RS485Address = iFirstRS485Address
+                ' The new controller goes through the start states: empty scales, weighing mode.
+                iFlag_Truck_Status = 0
 
                 DisableContextMenu(False)
                 ProgressBar_0.Top = Me.GrCurrentReading.Height - Me.ProgressBar_0.Height
@@ -83,6 +87,8 @@ Partial Public Class A2d_Weight
             End If
         Catch ex As Exception
             DoStop()
+        Finally
+            TimerMainLoop.Enabled = True
         End Try
 
     End Sub

@@ -86,8 +86,7 @@ Send_AGAIN_x:
     Function GetTickCount_Ext() As Integer
         Dim NEW_L_EndDate As DateTime
         NEW_L_EndDate = Microsoft.VisualBasic.Now
-        ' Nothing for a DateTime is its default value, so the first call stores the start time and
-        ' returns 0.
+        ' New sets L_StartDate, so the result counts the milliseconds since the form was made.
         If L_StartDate = Nothing Then
             L_StartDate = NEW_L_EndDate
         Else
@@ -511,9 +510,9 @@ Send_AGAIN_x:
         Get_Flag_Version_APPL = False
         Init_Version_APPL()
 
-        ' CInt rounds rather than truncates: 3124 * 0.001 = 3.124 selects entry 3, and 3124 >=
-        ' 3116 returns True. The table has entries 0 to 8 only.
-        iCard_main_version = CInt(0.001 * iCard_version__EX)
+        ' The main version is the whole thousands: 3124 selects entry 3, and 3124 >= 3116 returns
+        ' True; 2600 selects entry 2. The table has entries 0 to 8 only.
+        iCard_main_version = iCard_version__EX \ 1000
         If iCard_version__EX >= iVersion_APPL(iCard_main_version) Then
             Get_Flag_Version_APPL = True
         End If

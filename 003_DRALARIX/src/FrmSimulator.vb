@@ -38,9 +38,12 @@ Public Class FrmSimulator
     End Sub
 
     Private Sub btmSaveToBoard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btmSaveToBoard.Click
-        ' The write comes before the read-back, so the read follows the save just made.
+        ' The write comes before the read-back, so the read follows the save just made. The main
+        ' loop pauses meanwhile: the waits of the writes let its timer run.
+        CType(Master_M_Form, A2d_Weight).TimerMainLoop.Enabled = False
         Master_M_Form.Write_Simulator_Parameters()
         Master_M_Form.Read_Simulator_Parameters()
+        CType(Master_M_Form, A2d_Weight).TimerMainLoop.Enabled = True
 
     End Sub
 

@@ -25,6 +25,7 @@ Partial Class FrmTruckSummary
     Friend WithEvents LbLCapSpeed As System.Windows.Forms.Label
     Friend WithEvents LbLTrSumSpeed As System.Windows.Forms.Label
     Friend WithEvents btnSaveData As System.Windows.Forms.Button
+    Friend WithEvents btnPrintReport As System.Windows.Forms.Button
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
@@ -48,6 +49,7 @@ Partial Class FrmTruckSummary
         Me.LbLCapSpeed = New System.Windows.Forms.Label
         Me.LbLTrSumSpeed = New System.Windows.Forms.Label
         Me.btnSaveData = New System.Windows.Forms.Button
+        Me.btnPrintReport = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'LbLTrSumName
@@ -159,16 +161,24 @@ Partial Class FrmTruckSummary
         '
         'btnSaveData
         '
-        Me.btnSaveData.Location = New System.Drawing.Point(140, 228)
+        Me.btnSaveData.Location = New System.Drawing.Point(70, 228)
         Me.btnSaveData.Name = "btnSaveData"
         Me.btnSaveData.Size = New System.Drawing.Size(120, 30)
         Me.btnSaveData.Text = "Save"
+        '
+        'btnPrintReport
+        '
+        Me.btnPrintReport.Location = New System.Drawing.Point(210, 228)
+        Me.btnPrintReport.Name = "btnPrintReport"
+        Me.btnPrintReport.Size = New System.Drawing.Size(120, 30)
+        Me.btnPrintReport.Text = "Print"
         '
         'FrmTruckSummary
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 15)
         Me.ClientSize = New System.Drawing.Size(400, 272)
         Me.Controls.Add(Me.btnSaveData)
+        Me.Controls.Add(Me.btnPrintReport)
         Me.Controls.Add(Me.LbLCapID)
         Me.Controls.Add(Me.LbLTrSumID)
         Me.Controls.Add(Me.LbLCapDate)

@@ -1,7 +1,8 @@
 Imports System.IO
 ''' <summary>
 ''' The car summary window (written for this project): the main form fills its labels at the end
-''' of a car, and Save appends the car's record as one tab-separated line to the records file.
+''' of a car, Save appends the car's record as one tab-separated line to the records file, and Print
+''' opens the car's report.
 ''' </summary>
 Public Class FrmTruckSummary
     Inherits System.Windows.Forms.Form
@@ -24,5 +25,10 @@ Public Class FrmTruckSummary
         File.AppendAllText(cFileCarRecords, String.Join(vbTab, New String() {LbLTrSumID.Text, LbLTrSumDate.Text, _
             LbLTrSumWeight.Text.Trim, LbLTrSumLeft.Text.Trim, LbLTrSumRight.Text.Trim, LbLTrSumSpeed.Text.Trim, LbLTrSumName.Text}) & vbCrLf)
         btnSaveData.Enabled = False
+    End Sub
+
+    ' The car's report opens in a window of its own, which prints it through the print preview.
+    Private Sub btnPrintReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrintReport.Click
+        Master_M_Form.Open_Print_Report()
     End Sub
 End Class
