@@ -10,6 +10,7 @@ Public Module CommonMessages
 #Region "Texts"
     Public cAttention As String = "Attention"
     Public sError As String = "Error"
+    Public sErrorReading As String = "Error reading from the controller."
     Public PleaseNote As String = "Please note:"
     Public csInvalid_Data As String = "Invalid data"
     Public csValue_out_of_range As String = "Value out of range"
@@ -57,8 +58,8 @@ Public Module CommonMessages
     Public TheChannelNotAvailable As String = "Channel not available"
     Public sAre_you_sure_you_want_to_change As String = "Are you sure you want to change "
     Public sThis_will_cause_a_card_reset As String = "This will reset the controller."
-    Public theSCIBaudRate_to As String = "the SCI baud rate to "
-    Public theSamplingRate_to As String = "the sampling rate to "
+    Public theSCIBaudRate_to As String = "the SCI baud rate to XXXXX?"
+    Public theSamplingRate_to As String = "the sampling rate to XXXXX?"
     Public sNewBaudRate_WarningLeft As String = sAre_you_sure_you_want_to_change & theSCIBaudRate_to
     Public sNewBaudRate_WarningRight As String = vbCrLf & sThis_will_cause_a_card_reset
     Public sNewSamplingRate_WarningLeft As String = sAre_you_sure_you_want_to_change & theSamplingRate_to

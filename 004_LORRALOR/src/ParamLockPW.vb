@@ -33,10 +33,18 @@ Public Module ParamLockPW
     End Sub
 
     ''' <summary>
-    ''' The board's password word. The register that holds it is not known, so this gives "",
-    ''' which leaves the lock state as it is.
+    ''' The board's password word: "P" is answered "P=&lt;word&gt;", "P=_____" when none is set. No
+    ''' answer gives "", which leaves the lock state as it is.
     ''' </summary>
     Public Function Get_PARAM_LOCK_PW_From_board() As String
+        Try
+            m_CommPort.ClearInputBuffer()
+            m_CommPort.WriteCOM("P")
+            Dim n As Integer = m_CommPort.ReadCOM(30)
+            Dim s As String = m_CommPort.InputStreamString.Substring(0, n)
+            If s.StartsWith("P=") Then Return s.Substring(2).TrimEnd(ChrW(13))
+        Catch ex As Exception
+        End Try
         Return ""
     End Function
 

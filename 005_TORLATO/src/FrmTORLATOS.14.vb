@@ -506,7 +506,7 @@ Partial Public Class FrmTORLATOS
             If ValidationTest2(txtThreshold, txtZeroMax, LbLThreshold, LbLZeroMax) = False Then Return (False)
             If ValidationTest2(txtMaxSpeed, txtExpectedSpeed, LbLMaxSpeed, LbLExpectedSpeed) = False Then Return (False)
             Select Case s5
-                Case "LCIC-4CH/V1"
+                Case "LCIC-4CH-V1"
                     If _OptFillingBy_1.Checked Then
 
                         If ValidationTest2(txtTareHiLimit, txtTareLoLimit, LbLTareHiLimit, LbLTareLoLimit) = False Then Return (False)
@@ -521,7 +521,7 @@ Partial Public Class FrmTORLATOS
 
                     End If
 
-                Case "LCIC-4CH/V6"
+                Case "LCIC-4CH-V6"
 
                     If ValidationTest2(txtThreshold_In_CW, txtZeroMax, LBLThreshold_In_CW, LbLZeroMax) = False Then Return (False)
 

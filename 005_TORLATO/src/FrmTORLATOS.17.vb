@@ -329,7 +329,7 @@ Partial Public Class FrmTORLATOS
             ReDoComp(txtLibName.Text, UnReLibName)
             ReDoComp(txtFilter1.Text, UnReFilter1)
             ReDoComp(txtZeroMin.Text, UnReAutoZeroMin)
-            ReDoComp(txtZeroMin.Text, UnReAutoZeroMin)
+            ReDoComp(txtZeroMax.Text, UnReAutoZeroMax)
             ReDoComp(txtAutoZero_TimeLimit.Text, UnReAutoZero_TimeLimit)
             ReDoComp(txtSetpoint1.Text, UnReSetpoint1)
             ReDoComp(txtSetpoint2.Text, UnReSetpoint2)

@@ -442,7 +442,7 @@ Partial Public Class FrmTORLATOS
 
 		' Enable Set points for 4 ch - by default on
 		' SetPointsEnabled
-		Write_LCIC_WIM4(getWAddr(316), LBLWork, "0.00", sAnswer)
+		Write_LCIC_WIM4(getWAddr(316) & "1" & vbCr, LBLWork, "0.00", sAnswer)
 		' SpeedMovingAverage
 		Write_LCIC_WIM4(cW2_SPEED_FORMAT_N, LBLWork, "0.00", sAnswer)
 

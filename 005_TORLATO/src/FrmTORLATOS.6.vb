@@ -251,7 +251,7 @@ Loop_All_PORTS:
                 frm.Text = Messages.sFrmSelectChannel
                 frm.ShowDialog()
                 ' Mono leaves the other windows disabled when a modal dialog hides itself instead of closing.
-                Me.Enabled = True : zast.Enabled = True
+                Me.Enabled = True : zast.Enabled = True : F_SEL_PRT.Enabled = True
                 frm.BringToFront()
                 giCurChan = frm.SelectedChannel
                 iFlag_Channel_Changed = giCurChan

@@ -127,19 +127,6 @@ Partial Public Class FrmTORLATOS
             System.Threading.Thread.Sleep(cSR200)
         End If
 
-        '#with_PC
-        CurValue = txt_With_PC
-        If ChkWithPC.CheckState = CheckState.Checked Then
-            NewValue = 1
-        Else
-            NewValue = 0
-        End If
-
-        If NewValue <> CurValue Then
-            Write_LCIC_WIM("W939" & vbCr & NewValue.ToString("0") & vbCr, LBLWork, "0", sResponse)
-            System.Threading.Thread.Sleep(cSR200)
-        End If
-
 
         '#Threshold
         If_fParam_is_New_Then_Save_to_Board(txtThreshold, f_Threshold, getWAddr(42))

@@ -135,6 +135,7 @@ Partial Public Class FrmTORLATOS
         LbLUnitMaxZeroShift = Put(Of Label)(GrManualZero, "LbLUnitMaxZeroShift", 172, 22, 30, 18)
         GrMinMaxLimitationType = Put(Of GroupBox)(GrManualZero, "GrMinMaxLimitationType", 8, 44, 324, 62, Messages.GrMinMaxLimitationType_txt)
         RB_Fixed = Put(Of RadioButton)(GrMinMaxLimitationType, "RB_Fixed", 8, 16, 90, 20, Messages.RB_Fixed_txt)
+        RB_Fixed.Checked = True
         RB_Floating = Put(Of RadioButton)(GrMinMaxLimitationType, "RB_Floating", 100, 16, 100, 20, Messages.RB_Floating_txt)
         RB_SemiFloating = Put(Of RadioButton)(GrMinMaxLimitationType, "RB_SemiFloating", 204, 16, 112, 20, Messages.RB_SemiFloating_txt)
         txtAllowByMZ_ChangeAZLimits = Put(Of TextBox)(GrMinMaxLimitationType, "txtAllowByMZ_ChangeAZLimits", 8, 38, 40, 20, "0")
@@ -146,7 +147,7 @@ Partial Public Class FrmTORLATOS
         GrParameters.ContextMenu = ContextMenuGrParam
         GrWim_Parameters = Put(Of GroupBox)(GrParameters, "GrWim_Parameters", 8, 18, 400, 170, Messages.GrWim_Parameters_Txt)
         LbLThreshold = Put(Of Label)(GrWim_Parameters, "LbLThreshold", 8, 22, 100, 18, Messages.LbLThreshold_Txt)
-        txtThreshold = Put(Of TextBox)(GrWim_Parameters, "txtThreshold", 110, 20, 60, 20, "0")
+        txtThreshold = Put(Of TextBox)(GrWim_Parameters, "txtThreshold", 110, 20, 60, 20, "100")
         LbLUnit_threshold = Put(Of Label)(GrWim_Parameters, "LbLUnit_threshold", 172, 22, 36, 18, Messages.LbLUnit_threshold_Txt)
         LbLScaleWidth = Put(Of Label)(GrWim_Parameters, "LbLScaleWidth", 8, 46, 100, 18, Messages.LbLScaleWidth_Txt)
         txtScaleWidth = Put(Of TextBox)(GrWim_Parameters, "txtScaleWidth", 110, 44, 60, 20, "0.85")
@@ -319,7 +320,7 @@ Partial Public Class FrmTORLATOS
 
         ' Save, undo, messages and the hidden work fields.
         btnSaveToBoard = Put(Of NineRays.Win.Widgets.MultimediaButton)(Me, "btnSaveToBoard", 356, 566, 150, 40, Messages.btnSaveToBoard_Txt)
-        btnUnReDo = Put(Of Button)(Me, "btnUnReDo", 514, 566, 110, 40, "Undo")
+        btnUnReDo = Put(Of Button)(Me, "btnUnReDo", 514, 566, 110, 40, "UnDo")
         btnLang = Put(Of Button)(Me, "btnLang", 728, 580, 44, 26, "EN", False)
         btnLang.ContextMenu = CMLang
         LbLTimeoutMessage = Put(Of Label)(Me, "LbLTimeoutMessage", 8, 654, 764, 18)

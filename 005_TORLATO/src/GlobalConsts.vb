@@ -208,8 +208,8 @@ Public Module GlobalConsts
     End Function
 
     ''' <summary>
-    ''' Sends "O" (outputs) or "I" (inputs) on the open port: one "0"/"1" a line, at least four;
-    ''' anything else gives "".
+    ''' Sends "O" (outputs) or "I" (inputs) on the open port: one "0"/"1" for each, the highest first,
+    ''' at least four, of which the last four (4 to 1) are returned; anything else gives "".
     ''' </summary>
     Public Function Read_I_O_Status(ByVal I_O As String) As String
         Try
@@ -220,7 +220,7 @@ Public Module GlobalConsts
             Dim i As Integer = s.IndexOf(vbCr)
             If i >= 0 Then s = s.Substring(0, i)
             If s.Length < 4 OrElse s.Trim("0"c, "1"c) <> "" Then Return ""
-            Return s
+            Return s.Substring(s.Length - 4)
         Catch ex As Exception
             Return ""
         End Try

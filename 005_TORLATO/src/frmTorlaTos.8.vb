@@ -109,6 +109,17 @@ Partial Public Class FrmTORLATOS
           Write_LCIC_WIM(cW_CowmodeStartsByReSet2 + cu_Wim_mode.ToString("0") + vbCr, LBLWork, "0", Responce)
           System.Threading.Thread.Sleep(cSR200)
         End If
+        ' WIM with PC (939) is written here, before the read-back below shows the board's value.
+        tmp_Cmode = txt_With_PC
+        If ChkWithPC.CheckState = CheckState.Checked Then
+          cu_Wim_mode = 1
+        Else
+          cu_Wim_mode = 0
+        End If
+        If cu_Wim_mode <> tmp_Cmode Then
+          Write_LCIC_WIM("W939" + vbCr + cu_Wim_mode.ToString("0") + vbCr, LBLWork, "0", Responce)
+          System.Threading.Thread.Sleep(cSR200)
+        End If
         '----------------
       Case gc6CATCH_Card_version6, gc7SORT_Card_version7
         If chkCW_modeStartsByReSet.CheckState = CheckState.Checked Then
@@ -175,6 +186,7 @@ Partial Public Class FrmTORLATOS
     '-----------------------
 
 
+    Read_LCIC_WIM("R939" + vbCr, LBLWork, "0", tmp, "0")
     i_WIM_WITH_PC_D = LBLWork.Text
     If i_WIM_WITH_PC_D = 1 Then
       ChkWithPC.CheckState = CheckState.Checked

@@ -18,10 +18,11 @@
 ' (0.0001 ... 50 in 1-2-5 steps). The initial calibration is zero 100000, gain 0.01, index 12
 ' (step 1), unit kg: 100 counts per kg.
 '
-' Replies end in CR. Registers: "R<n>" -> "<n> <value %e>", unset "-1.797693e+308"; "W<n>" ->
-' "<n>", then the value line -> "<value> OK" ("ok" for 10298). A number line right after an "R"
-' reply, with no "W" before it, is echoed. Weights "?" and "!" in %e ("1.234500e+01"); "<" plain
-' integer; "!" = channel 1 CR channel 2 CR CR. "O"/"I" = 8 characters 0/1, first = output/input 8.
+' Replies end in CR, but the bare channel digit that "0" and "1".."4" give. Registers: "R<n>" ->
+' "<n> <value %e>", unset "-1.797693e+308"; "W<n>" -> "<n>", then the value line -> "<value> OK"
+' ("ok" for 10298). A number line right after an "R" reply, with no "W" before it, is echoed.
+' Weights "?" and "!" in %e ("1.234500e+01"); "<" plain integer; "!" = channel 1 CR channel 2 CR CR.
+' "O"/"I" = 8 characters 0/1, first = output/input 8.
 ' Upper-case output letters set the output's status to 0, lower-case to 1; they are answered
 ' with the "O" status in general mode only (in a weighing mode nothing is read back).
 ' "w" enters the card type's weighing mode ("V" then answers its name, e.g. "Wim-mode"); "x"
@@ -200,8 +201,8 @@ Module Program
         Loop
     End Function
 
-    Sub Reply(s As String)
-        Dim bytes = Text.Encoding.ASCII.GetBytes(s & vbCr)
+    Sub Reply(s As String, Optional sEnd As String = vbCr)
+        Dim bytes = Text.Encoding.ASCII.GetBytes(s & sEnd)
         Out.Write(bytes, 0, bytes.Length)
         Out.Flush()
     End Sub
@@ -320,10 +321,10 @@ Module Program
             Case "?"c : Reply(Fmt(Weight(Chan)))
             Case "<"c : Reply(CStr(CLng(AD(Chan))))
             Case "!"c : Reply(Fmt(Weight(1)) & vbCr & Fmt(Weight(2)) & vbCr)
-            Case "0"c : Reply(CStr(Chan))
+            Case "0"c : Reply(CStr(Chan), "")
             Case "1"c To "4"c
                 Chan = AscW(c) - 48
-                Reply(CStr(Chan))
+                Reply(CStr(Chan), "")
             Case "A"c To "H"c, "a"c To "h"c
                 Outputs(8 - ((AscW(c) Or 32) - 96)) = If(c < "a"c, "0"c, "1"c)
                 If Mode = "" Then Reply(New String(Outputs))
