@@ -1,65 +1,5 @@
 Partial Public Class frm_LCIC_4CH_CALIB
     Inherits System.Windows.Forms.Form
-    Private iFlag_CurrZeroNLSAStatus As Integer
-    Private Const ciFlag_StartZeroNLSAStatus As Integer = 11
-    Private Const ciFlag_WgtZeroNLSAStatus As Integer = 222
-    Private Const ciReadAfterSave_Max As Integer = 5000
-    Private Flag_Vibration_for_txt_OutputLoadcell As Boolean
-    Private LbLNext_Text As String
-    Private Board_isBuzy_by_another_Application As Boolean
-    Private Timer_counter As Integer
-    Private Invalid_sample_weight_Flag As Boolean
-    Private iE_X1 As Integer
-    Private iE_X2 As Integer
-    Private iE_X3 As Integer
-    Private iE_X4 As Integer
-    Private DLED_A2D_Width_0_5 As Single
-    Private b_LoadCell_mV_V_Flag As Boolean
-    Private b_Resolution_Flag As Boolean
-    Private fCurResolution As Single
-    Friend fCurResolution_new As Single
-    Private toolTip1 As System.Windows.Forms.ToolTip
-    Friend toolTip_Big As System.Windows.Forms.ToolTip
-    Private LCIC_WIM_CurrentRequest As String
-    Private LCIC_WIM_CurrentResponse As String
-    Friend WithEvents Cbx_Unit As System.Windows.Forms.ComboBox
-    Friend WithEvents txtMaximumLoad As System.Windows.Forms.TextBox
-    Friend WithEvents txtLoadCellsCapacity As System.Windows.Forms.TextBox
-    Friend WithEvents CbxResolution As System.Windows.Forms.ComboBox
-    Friend WithEvents TmrLCIC_ResponceSimulator As System.Windows.Forms.Timer
-    Friend WithEvents LbLFullUnit As System.Windows.Forms.Label
-    Friend WithEvents LbLMaxUnit As System.Windows.Forms.Label
-    Friend WithEvents LbLResolutionUnit As System.Windows.Forms.Label
-    Friend WithEvents LbLZeroA2D As System.Windows.Forms.Label
-    Friend WithEvents LbLGainC_NC As System.Windows.Forms.Label
-    Friend WithEvents GrCurrentReading As System.Windows.Forms.GroupBox
-    Friend WithEvents LbLUnitWgt As System.Windows.Forms.Label
-    Friend WithEvents btnZero As System.Windows.Forms.Button
-    Friend WithEvents btnNext As System.Windows.Forms.Button
-    Friend WithEvents btnBack As System.Windows.Forms.Button
-    Friend WithEvents btnCancel As System.Windows.Forms.Button
-    Friend WithEvents LbLSpecifyWeight As System.Windows.Forms.Label
-    Friend WithEvents txtSpecifyWeight As System.Windows.Forms.TextBox
-    Friend WithEvents LbLClickWeight As System.Windows.Forms.Label
-    Friend WithEvents LbLNext As System.Windows.Forms.Label
-    Friend WithEvents LbLUnitZero As System.Windows.Forms.Label
-    Friend WithEvents LbLWeight As System.Windows.Forms.Label
-    Friend WithEvents DLED_A2D As NineRays.Win.Widgets.DigitalLED
-    Friend WithEvents LbLCalibEfficiencyOld As System.Windows.Forms.Label
-    Friend WithEvents LbLCalibEfficiency As System.Windows.Forms.Label
-    Friend WithEvents LbLClickZero As System.Windows.Forms.Label
-    Friend WithEvents btnReady As System.Windows.Forms.Button
-    Friend WithEvents btnLibrary As System.Windows.Forms.Button
-    Friend WithEvents txtCalib_Name As System.Windows.Forms.TextBox
-    Friend WithEvents ChkSave2Library As System.Windows.Forms.CheckBox
-    Friend WithEvents btnSuspendResume As System.Windows.Forms.Button
-    Friend Flag_Vibration_for_TimeoutMessage As Boolean
-    Friend WithEvents lblErrMessage As System.Windows.Forms.Label
-    Friend WithEvents LbLTimeoutMessage As System.Windows.Forms.Label
-    Friend WithEvents CbxLoadCellmV_V As System.Windows.Forms.ComboBox
-    Friend WithEvents txtLoadCellmV_V_REAL As System.Windows.Forms.TextBox
-    Friend WithEvents txtZeroBalance_REAL As System.Windows.Forms.TextBox
-    Friend WithEvents LbLGainStep1Capt As System.Windows.Forms.Label
 
 
 #Region "Do_EnDis_able"
@@ -122,11 +62,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 #End Region
 
 #Region "CbxLoadCellmV_V_TextChanged_1"
-    Private fCurLoadCellmV_V As Single
-    Private sCur_Unit As String
 
-    Friend fcbxCurLoadCellmV_V_new As Single
-    Private Overflow_Flag As Boolean
 
 #End Region
 
@@ -248,7 +184,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 ' keeps its unmatched text.
                 If Combo_Box.Name = "Cbx_Unit" Then
                     Combo_Box.Text = OldCBX_Text_Unit
-                ElseIf Combo_Box.Name = "CbxLoadCellmV" Then
+                ElseIf Combo_Box.Name = "CbxLoadCellmV_V" Then
                     Combo_Box.Text = OldCBX_Text_mV_V
                 ElseIf Combo_Box.Name = "CbxResolution" Then
                     Combo_Box.Text = OldCBX_Text_Resol_ind
@@ -260,20 +196,9 @@ Partial Public Class frm_LCIC_4CH_CALIB
 #End Region
 #Region "CbxResolution"
 
-    Private OldCBX_Text_mV_V As String, OldCBX_Text_Unit As String, OldCBX_Text_Resol_ind As String
 
 
-    Private Activated_form_End_Flag As Boolean
 
-    Friend fCurResolution_old As Single
-    Private dGain_old As Double
-    Friend Gain_Final As String
-    Private Sample_Weight_A2D_Flag As Boolean
-    Private Sample_Weight_A2D_Aver As Long
-    Private Sample_Weight_A2D_index As Long
-    Private Sample_Weight_A2D_Start As Integer
-    Private Weight_SkipTrue_NextFalse_Flag As Boolean
-    Private Activated_form_Flag As Boolean
 
     Private Sub CbxResolution_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CbxResolution.TextChanged
         If Activated_form_Flag = False Then Exit Sub
@@ -310,7 +235,6 @@ Partial Public Class frm_LCIC_4CH_CALIB
     End Sub
 #End Region
 #Region "Cbx_Unit"
-    Friend sCur_Unit_new As String
     Private Sub Cbx_Unit_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cbx_Unit.TextChanged
 
         ParamLockPW.Update_PW_Timeout()
@@ -581,5 +505,4 @@ Partial Public Class frm_LCIC_4CH_CALIB
 
     End Sub
 
-    Friend CurStep As Byte
 End Class

@@ -12,8 +12,8 @@ Public Class Lab
     ''' Eleven slots, 0 to 10. Slot i pairs a real weight with the card reading for it, and slot 0
     ''' is the origin.
     ''' </summary>
-    Private txtWGTreal_(10) As Single
-    Private txtWGTcard_(10) As Single
+    Friend txtWGTreal_(10) As Single
+    Friend txtWGTcard_(10) As Single
 
     Private LbLWgtPoints(10) As Label
 
@@ -45,9 +45,9 @@ Public Class Lab
     Dim myXGraphics As System.Drawing.Graphics
 
 
-    Dim Flag_XXXX As Boolean = False
-    Dim sWgtUnit As String = "kg"
-    Dim txtMaxCap_Text As String = "1000"
+    Friend Flag_XXXX As Boolean = False
+    Friend sWgtUnit As String = "kg"
+    Friend txtMaxCap_Text As String = "1000"
     Dim iSz As Integer = 15
 
 #Region " Windows Form Designer generated code "
@@ -454,7 +454,7 @@ Public Class Lab
         ' Indexes run 0 To TableSz inclusive, so the table size must stay at 10 or below to fit
         ' the eleven-slot arrays. Slots past 6 keep weight 0 because Init_Wgts fills only 0 to 6.
         For i = 0 To TableSz
-
+            If Me.LbLWgtPoints(i) IsNot Nothing Then Me.LbLWgtPoints(i).Dispose()
             Me.LbLWgtPoints(i) = New Label
             Me.LbLWgtPoints(i).BackColor = System.Drawing.Color.Yellow
             Me.LbLWgtPoints(i).BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle

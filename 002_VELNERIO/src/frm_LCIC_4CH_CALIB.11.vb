@@ -363,7 +363,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                     ' hidden and the warning is shown instead, with the progress bar placed under
                     ' it.
                     If frm.LbLWelcome.Width > frm.LbLAutoSize0.Width Then
-                        frm.LbL_LCIC_WIM.Visible = False
+                        frm.LbL_ELRELIO_WIM.Visible = False
                         frm.LbLWelcomTo.Visible = False
                         frm.LbLCalib.Visible = False
                         frm.LBLClick.Visible = False

@@ -264,7 +264,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 ' 1 means the mode was left and the read is retried; 0 means the user declined and
                 ' End stops the whole application; any other result tries the next mode and
                 ' finally shows the read error.
-                Select Case Me.Exit_From_XXX_mode(sResponse, "WIM-mode")
+                Select Case Me.Exit_From_XXX_mode(sResponse, "Wim-mode")
                     Case 1
                         Continue Do
                     Case 0

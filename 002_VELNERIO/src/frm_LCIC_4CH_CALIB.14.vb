@@ -1,7 +1,6 @@
 Partial Public Class frm_LCIC_4CH_CALIB
     Inherits System.Windows.Forms.Form
 
-    Private Const cMaxLoadApplied As Single = 150000.0#
 
     ''' <summary>
     ''' Returns True only when the card sent something within the read and the 30 ms wait. A read

@@ -447,7 +447,7 @@ GAIN_SIM_Skipped:
             Get_Right_To_Save()
             If fLoadCellmV_V_REAL_Old <> CSng(txtLoadCellmV_V_REAL.Text) Then Write_LCIC_WIM_6("W21" & vbCr & txtLoadCellmV_V_REAL.Text & vbCr, "21", LbLZeroZeroA2D, "0.00", DataToReturn, ProgressBar1)
 
-            If fLoadCellmV_V_REAL_Old <> CSng(txtLoadCellmV_V_REAL.Text) Then Write_LCIC_WIM_6("W31" & vbCr & txtLoadCellmV_V_REAL.Text & vbCr, "21", LbLZeroZeroA2D, "0.00", DataToReturn, ProgressBar1)
+            If fLoadCellmV_V_REAL_Old <> CSng(txtLoadCellmV_V_REAL.Text) Then Write_LCIC_WIM_6("W31" & vbCr & txtLoadCellmV_V_REAL.Text & vbCr, "31", LbLZeroZeroA2D, "0.00", DataToReturn, ProgressBar1)
 
             If fZeroBalance_REAL_Old <> CSng(txtZeroBalance_REAL.Text) Then Write_LCIC_WIM_6("W26" & vbCr & txtZeroBalance_REAL.Text & vbCr, "26", LbLZeroZeroA2D, "0.00", DataToReturn, ProgressBar1)
 

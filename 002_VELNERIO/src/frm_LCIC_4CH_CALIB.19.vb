@@ -52,6 +52,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 TryMe:
         sResponse = ""
         If Get_Response_From_LCIC(R_command, 25 + CharCntr, sResponse) = False Then
+            txtControl.Text = defaultValue
             Exit Sub
         End If
 
@@ -82,6 +83,7 @@ TryMe:
                 txtControl.BackColor = Color.White
                 Add_Step_Show_ProgrBar2(5)
             Catch ex As Exception
+                txtControl.Text = defaultValue
             End Try
         Else
             Thread.Sleep(100)
@@ -485,7 +487,7 @@ TryMe:
             'Messages.MsgUsereducedMAC6 = . Excluded first Zero Point. Name of final NLSA Table: "XXXXX"
             sMess2User = sMess2User & Messages.MsgUsereducedMAC6.Replace("XXXXX", i2Idx_for_COMPLA_BUG - 1)
 
-            MessageBox.Show(sMess2User, CommonMessages.cAttention, MessageBoxButtons.OK, cA_WIM_AUTOZERO_WGT_LO_N)
+            MessageBox.Show(sMess2User, CommonMessages.cAttention, MessageBoxButtons.OK, CType(cA_WIM_AUTOZERO_WGT_LO_N, MessageBoxIcon))
 
         End If
         MAC_Test = i2Idx_for_COMPLA_BUG

@@ -437,6 +437,9 @@ Partial Public Class frm_LCIC_4CH_CALIB
         btnNext.BackColor = SystemColors.Control
         zast2.Show()
         zast2.Hide()
+        ' Windows activates this window again within Hide, which runs Calib_ACtivate for the new
+        ' channel here; Mono activates it later, when the state below has moved on.
+        If Not Activated_form_Flag Then Calib_ACtivate()
         Select Case iFlag_Channel_Changed
             Case 1
                 ChangeChannel()

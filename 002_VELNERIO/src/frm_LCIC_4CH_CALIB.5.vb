@@ -25,6 +25,9 @@ Partial Public Class frm_LCIC_4CH_CALIB
         ' Activated again. The check above then returns at once, so the body is not re-entered
         ' while it runs, and it does not repeat on later activations unless the flag is cleared.
         Activated_form_Flag = True
+        ' The main loop stays off while the start talks to the board (Ctrl+E runs it again from a
+        ' later activation); do_A2D_WGT starts the loop again.
+        TimerMainLoop.Enabled = False
         Dim OS_Name As String
 
         Init_Labels()
@@ -181,6 +184,7 @@ cAttention, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefau
         LbLBaudRate.Text = iUartBaudRate
         BackCalibUnit()
         Read_All_Calib_Parameters(1)
+        Get_ParamLock_Status()
         Me.Text = gCaption_origin
 
         zast2.ProgressBar1.Value = zast2.ProgressBar1.Maximum

@@ -585,7 +585,7 @@ LoopRestart_2:
 				' A visible, numeric counter field overrides that default.
 				If IsNumeric2(txtCalibCounter.Text) Then sTmp_Calibration_Number = CStr(Convert.ToInt32(txtCalibCounter.Text))
 			End If
-			Call Write_LCIC_WIM_6(sW9_CalibNumber_CH(giCurChan) + sTmp_Calibration_Number + vbCr, sR9_CalibNumber_CH(giCurChan), LbLCounterD, "000000", sTmpVar40Char, ProgressBar1)
+			Call Write_LCIC_WIM_6(sW9_CalibNumber_CH(giCurChan) + sTmp_Calibration_Number + vbCr, sA9_CalibNumber_CH(giCurChan), LbLCounterD, "000000", sTmpVar40Char, ProgressBar1)
 			SimNext_calib_counter = CInt(sTmp_Calibration_Number)
 			Call Write_LCIC_WIM_6(sW8_Date_CH(giCurChan) + fNew_Date_calib.ToString("000000") + vbCr, sA8_Date_CH(giCurChan), LBLWork, "000000", sTmpVar40Char, Progress_Bar1)
 			AddrCH8Gain = sW11_Time_CH(giCurChan)

@@ -20,7 +20,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
     Friend WithEvents LbLClickWeight As System.Windows.Forms.Label
     Friend WithEvents DLED_A2D As NineRays.Win.Widgets.DigitalLED
     Friend WithEvents txtStatus As System.Windows.Forms.TextBox
-    Friend WithEvents clstPorts As System.Windows.Forms.CheckedListBox
+    Public WithEvents clstPorts As System.Windows.Forms.CheckedListBox
     Friend WithEvents LbLNext2 As System.Windows.Forms.Label
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents LbLAutoSize As System.Windows.Forms.Label
@@ -95,7 +95,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
     Friend WithEvents LbLFullUnit As Label
     Friend WithEvents CM_Lang As MenuItem
     Friend WithEvents LbLmV_V As Label
-    Friend WithEvents ProgressBar1 As ProgressBar
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
     Friend WithEvents txtCalibCounter As TextBox
     Friend WithEvents TmrLCIC_ResponceSimulator As System.Windows.Forms.Timer
     Friend WithEvents cmShowAllChannalsWgt As ContextMenu
@@ -118,7 +118,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
     Friend WithEvents ChkSIM_CALIB As CheckBox
     Friend WithEvents txtLoadCellOutput_SIM As TextBox
     Friend WithEvents txtLoadCellmV_V_REAL As TextBox
-    Friend WithEvents ProgressBarLC As ProgressBar
+    Friend WithEvents ProgressBarLC As System.Windows.Forms.ProgressBar
     Friend WithEvents ChkFast_digital_calibration As CheckBox
     Friend WithEvents LbLGainStep1Val As Label
     Friend WithEvents LbLLastTypeCalib As Label
@@ -545,10 +545,10 @@ Partial Public Class frm_LCIC_4CH_CALIB
     Private Const cA_NLC_MaxSlope As Integer = 140
     Public fNLC_MaxSlope As Single
 
-    'W151 = 160320 Date of Non Linear Scale Adjustment
+    'W151 = 32016 Date of Non Linear Scale Adjustment (month, day, year as the save writes it)
     Private Const cA_NLC_DateYYMMDD As Integer = 151
     Public iNLC_DateYYMMDD As Single
-    Private Const cD_NLC_DateYYMMDD As Single = 160320.0
+    Private Const cD_NLC_DateYYMMDD As Single = 32016.0
 
     'W152 = 1648 Time of Non Linear Scale Adjustment
     Private Const cA_NLC_TimeHHmm As Integer = 152
