@@ -36,6 +36,27 @@ Public NotInheritable Class ControllerLink
         File.WriteAllLines(LoadFile, Array.ConvertAll(counts, Function(c) c.ToString()))
     End Sub
 
+    ''' <summary>
+    ''' Runs one test method in a second xunit process, for jobs that end the program: the test
+    ''' method acts when the environment variable is set. Checks the child ended with code 0
+    ''' before xunit's summary, and returns what it printed.
+    ''' </summary>
+    Public Shared Function RunEndingChild(ByVal method As String, ByVal variable As String, ByVal value As String, ByVal runFolder As String) As String
+        Dim info As New ProcessStartInfo("mono", """" & Environment.GetCommandLineArgs()(0) & """ """ &
+            New Uri(GetType(ControllerLink).Assembly.CodeBase).LocalPath & """ -method " & method)
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.EnvironmentVariables(variable) = value
+        info.EnvironmentVariables("TMPDIR") = runFolder   ' the child cannot clean up after itself
+        Using child As Process = Process.Start(info)
+            Dim sOut As String = child.StandardOutput.ReadToEnd()
+            child.WaitForExit()
+            Xunit.Assert.DoesNotContain("Total:", sOut)   ' it ended before xunit's summary
+            Xunit.Assert.Equal(0, child.ExitCode)
+            Return sOut
+        End Using
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", mSocat.Id.ToString()).WaitForExit()
         mSocat.WaitForExit(3000)

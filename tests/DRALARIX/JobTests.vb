@@ -403,20 +403,9 @@ Public Class CarHunterTests
     ''' <summary>Exit ends the process, so a second test run does it and this one watches.</summary>
     <Fact>
     Public Sub Job12_exit_asks_first()
-        Dim info As New ProcessStartInfo("mono", """" & Environment.GetCommandLineArgs()(0) & """ """ &
-            New Uri(GetType(CarHunterTests).Assembly.CodeBase).LocalPath & """ -method Tests.CarHunterTests.Exit_child")
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        info.EnvironmentVariables("DRALARIX_EXIT") = "1"
-        info.EnvironmentVariables("TMPDIR") = mRun   ' the child cannot clean up after itself
-        Using child As Process = Process.Start(info)
-            Dim sOut As String = child.StandardOutput.ReadToEnd()
-            child.WaitForExit()
-            Assert.Contains("still running after No", sOut)
-            Assert.Contains("Are you sure you want to exit from LCIC-4CH-CAR-HUNTER?|Are you sure", sOut)
-            Assert.DoesNotContain("Total:", sOut)   ' it ended before xunit's summary
-            Assert.Equal(0, child.ExitCode)
-        End Using
+        Dim sOut As String = ControllerLink.RunEndingChild("Tests.CarHunterTests.Exit_child", "DRALARIX_EXIT", "1", mRun)
+        Assert.Contains("still running after No", sOut)
+        Assert.Contains("Are you sure you want to exit from LCIC-4CH-CAR-HUNTER?|Are you sure", sOut)
     End Sub
 
     <Fact>

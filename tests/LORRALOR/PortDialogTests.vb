@@ -222,19 +222,8 @@ Public Class PortDialogTests
     ''' <summary>Ending ends the process, so a second test run does it and this one watches.</summary>
     <Theory, InlineData("menu"), InlineData("close")>
     Public Sub Job7_Exit_or_closing_the_dialog_ends_the_program(ByVal how As String)
-        Dim info As New ProcessStartInfo("mono", """" & Environment.GetCommandLineArgs()(0) & """ """ &
-            New Uri(GetType(PortDialogTests).Assembly.CodeBase).LocalPath & """ -method Tests.PortDialogTests.Ending_child")
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        info.EnvironmentVariables("LORRALOR_END") = how
-        info.EnvironmentVariables("TMPDIR") = mRun   ' the child cannot clean up after itself
-        Using child As Process = Process.Start(info)
-            Dim sOut As String = child.StandardOutput.ReadToEnd()
-            child.WaitForExit()
-            Assert.Contains("dialog up", sOut)
-            Assert.DoesNotContain("Total:", sOut)   ' it ended before xunit's summary
-            Assert.Equal(0, child.ExitCode)
-        End Using
+        Dim sOut As String = ControllerLink.RunEndingChild("Tests.PortDialogTests.Ending_child", "LORRALOR_END", how, mRun)
+        Assert.Contains("dialog up", sOut)
     End Sub
 
     <Fact>

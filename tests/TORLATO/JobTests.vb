@@ -363,20 +363,9 @@ Public Class TorlatoJobTests
     ''' <summary>Ending ends the process, so a second test run does it and this one watches.</summary>
     <Theory, InlineData("menu"), InlineData("Esc")>
     Public Sub Job9_Exit_asks_No_keeps_the_program_and_Yes_ends_it(ByVal how As String)
-        Dim info As New ProcessStartInfo("mono", """" & Environment.GetCommandLineArgs()(0) & """ """ &
-            New Uri(GetType(TorlatoJobTests).Assembly.CodeBase).LocalPath & """ -method Tests.TorlatoJobTests.Ending_child")
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        info.EnvironmentVariables("TORLATO_END") = how
-        info.EnvironmentVariables("TMPDIR") = mRun   ' the child cannot clean up after itself
-        Using child As Process = Process.Start(info)
-            Dim sOut As String = child.StandardOutput.ReadToEnd()
-            child.WaitForExit()
-            Assert.Contains("asked: Are you sure you want to exit?", sOut)
-            Assert.Contains("kept after No", sOut)
-            Assert.DoesNotContain("Total:", sOut)   ' it ended before xunit's summary
-            Assert.Equal(0, child.ExitCode)
-        End Using
+        Dim sOut As String = ControllerLink.RunEndingChild("Tests.TorlatoJobTests.Ending_child", "TORLATO_END", how, mRun)
+        Assert.Contains("asked: Are you sure you want to exit?", sOut)
+        Assert.Contains("kept after No", sOut)
     End Sub
 
     <Fact>
