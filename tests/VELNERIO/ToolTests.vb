@@ -1,0 +1,160 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+Imports VELNERIO
+Imports V = VELNERIO.GlobalConsts
+Imports L = LORRALOR.GlobalConsts
+
+''' <summary>
+''' Issue 7's library, non-linear scale adjustment, fast digital calibration and staff tools, from
+''' the wizard's start as VelnerioJobTests starts it (My.Application's OnCreateMainForm, the first
+''' Activated, the user's clicks from a timer); the rules they rest on run on a wizard that has not
+''' started. The library lists its files only under MONO_IOMAP=all (test.sh sets it).
+''' </summary>
+<Collection("PortDialog")>
+Public Class VelnerioToolTests
+    Implements IDisposable
+
+    Private Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+    Private ReadOnly mOldDir As String = Environment.CurrentDirectory
+    Private ReadOnly mRun As String = Path.Combine(Path.GetTempPath(), "velnerio" & Guid.NewGuid().ToString("N"), "bin")
+    Private ReadOnly mWatchdog As New Threading.Timer(Sub(o) Environment.Exit(3), Nothing, 170000, Threading.Timeout.Infinite)
+    Private mLink As ControllerLink
+    Private mUser As Timer
+    Private m As frm_LCIC_4CH_CALIB
+    ''' <summary>Answers for the next message boxes, in turn, and the texts of the boxes answered.</summary>
+    Private ReadOnly mAnswers As New Queue(Of String)
+    Private ReadOnly mBoxes As New List(Of String)
+
+    Public Sub New()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If f.GetType().Assembly IsNot GetType(frm_LCIC_4CH_CALIB).Assembly Then f.Dispose()
+        Next
+        Directory.CreateDirectory(mRun)
+        Environment.CurrentDirectory = mRun
+        L.Appldir = mRun
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mWatchdog.Dispose()
+        If mUser IsNot Nothing Then mUser.Dispose()
+        L.MasterForm_Flag = True
+        If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
+        If m IsNot Nothing Then
+            m.TimerMainLoop.Enabled = False
+            NLSA()?.Dispose()
+            V.Lib_Calib_Form?.Dispose() : V.Lib_Calib_Form = Nothing
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If Not TypeOf f Is FrmSelectChannel Then f.Dispose()
+            Next
+            m.Dispose()
+        End If
+        If mLink IsNot Nothing Then mLink.Dispose()
+        Environment.CurrentDirectory = mOldDir
+        If Environment.GetEnvironmentVariable("KEEP") Is Nothing Then Directory.Delete(Path.GetDirectoryName(mRun), True)
+    End Sub
+
+    ''' <summary>Starts the wizard on a WIM card (V3.128) and picks channel 1, as VelnerioJobTests does.</summary>
+    Private Sub Start_Program(ByVal ParamArray options() As String)
+        mLink = New ControllerLink(3, options)
+        mLink.SetLoad(100000)
+        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
+        L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
+        L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
+        LORRALOR.ParamLockPW.iPARAM_LOCK_Status = 0 : LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
+        Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
+        app.GetType().GetMethod("OnCreateMainForm", F).Invoke(app, Nothing)
+        m = V.Master_M_Form
+        User()
+        m.Show()
+        Assert.True(Until(Function() m.CurStep = 1 AndAlso m.Visible AndAlso m.TimerMainLoop.Enabled, 60000))
+    End Sub
+
+    ''' <summary>The user: splash, channel 1, the warning's OK, and the message boxes from mAnswers (else the last button).</summary>
+    Private Sub User()
+        mUser = New Timer With {.Interval = 100}
+        AddHandler mUser.Tick,
+            Sub()
+                If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
+                Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)?.btnChannels(1)?.PerformClick()
+                If V.zast2.btnOk.Visible AndAlso Not L.Zast_Close_Flag Then V.zast2.btnOk.PerformClick()
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                If box IsNot Nothing AndAlso box.Visible Then
+                    mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
+                    Dim sButton As String = If(mAnswers.Count > 0, mAnswers.Dequeue(), "")
+                    box.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Last(Function(b) sButton = "" Or b.Text.Replace("&", "") = sButton).PerformClick()
+                End If
+            End Sub
+        mUser.Start()
+    End Sub
+
+    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
+        Dim limit As Date = Now.AddMilliseconds(ms)
+        While Not cond() AndAlso Now < limit
+            L.Delay(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Function NLSA() As frmNonLinearScaleAdjustment
+        Return CType(GetType(frm_LCIC_4CH_CALIB).GetField("frm_NonLinearScaleAdjustment", F).GetValue(m), frmNonLinearScaleAdjustment)
+    End Function
+
+    ''' <summary>Registers of the controller, read as the program reads them, between two passes of its main loop.</summary>
+    Private Function Board(ByVal ParamArray iRegs() As Integer) As String()
+        Dim s As String = "", bLoop As Boolean = m.TimerMainLoop.Enabled
+        m.TimerMainLoop.Enabled = False
+        Board = iRegs.Select(Function(r)
+                                 m.Read_LCIC_WIM("R" & r & vbCr, m.LBLWork, "0.######", s, "-1")
+                                 Return m.LBLWork.Text
+                             End Function).ToArray()
+        m.TimerMainLoop.Enabled = bLoop
+    End Function
+
+    ''' <summary>Step 2 with the given name and maximum load, zero and weight skipped, saved at step 5 (Yes, stay).</summary>
+    Private Sub Calibrate(ByVal sName As String, ByVal sMax As String, ByVal bLibrary As Boolean)
+        While m.CurStep > 1 : m.btnBack.PerformClick() : End While
+        m.btnNext.PerformClick()
+        m.txtCalib_Name.Text = sName : m.txtMaximumLoad.Text = sMax : m.ChkSave2Library.Checked = bLibrary
+        m.btnNext.PerformClick()
+        m.btnSkip.PerformClick()
+        m.btnSkip.PerformClick()
+        Assert.True(Until(Function() m.CurStep = 5))
+        mAnswers.Enqueue("Yes") : mAnswers.Enqueue("No")
+        m.btnNext.PerformClick()
+        Assert.True(Until(Function() m.LbLNext.Text = Messages.csAfterCalibration AndAlso m.btnBack.Enabled, 30000))
+    End Sub
+
+    <Fact>
+    Public Sub Job1_library_save_at_step_5_find_apply_to_the_board_delete()
+        Start_Program()
+        Calibrate("Tank3", "1500", True)
+        Calibrate("Tank4", "1200", False)
+        Assert.Equal({"1200", "5529966", "27444"}, Board(1004, 1024, 1025))
+        m.btnBack.PerformClick() : m.btnBack.PerformClick() : m.btnBack.PerformClick()
+        Assert.True(m.btnLibrary.Visible And m.btnLibrary.Enabled)
+        m.btnLibrary.PerformClick()
+        Dim lf As Lib_CalibForm = V.Lib_Calib_Form
+        Assert.True(lf.Visible)
+        Assert.Equal({"Tank3"}, lf.lstFiles.Items.Cast(Of String).ToArray())
+        lf.lstFiles.SelectedIndex = 0
+        Assert.Contains("Maximum applied capacity: 1500", lf.txtDetails.Text)
+        mAnswers.Enqueue("Yes") : mAnswers.Enqueue("OK")
+        lf.btnSaveToBoard.PerformClick()
+        Assert.True(Until(Function() Not lf.Visible AndAlso Not m.Flag_Try_To_save_Calib_From_Library, 30000))
+        Assert.Equal({"1500", "5529966", "27443"}, Board(1004, 1024, 1025))
+        Assert.Equal({Messages.cAreUsureUwant2Calibrate, Messages.sSuccessInCalibration & vbCrLf & Messages.sClickOK_toContinue}, mBoxes.Skip(4).ToArray())
+        ' Delete: the library again from step 2.
+        m.btnBack.PerformClick()
+        m.btnNext.PerformClick()
+        m.btnLibrary.PerformClick()
+        Assert.True(lf.Visible)
+        lf.lstFiles.SelectedIndex = 0
+        mAnswers.Enqueue("Yes")
+        lf.btnDelete.PerformClick()
+        Assert.Empty(lf.lstFiles.Items)
+        Assert.False(File.Exists(L.Full_Library_Dir_name & "\Tank3.Lbr"))
+    End Sub
+
+End Class
