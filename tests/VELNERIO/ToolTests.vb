@@ -157,4 +157,39 @@ Public Class VelnerioToolTests
         Assert.False(File.Exists(L.Full_Library_Dir_name & "\Tank3.Lbr"))
     End Sub
 
+    <Fact>
+    Public Sub Job2_non_linear_table_read_points_real_weights_graph_save_to_the_board_undo()
+        Start_Program()
+        Dim n As frmNonLinearScaleAdjustment = NLSA()
+        m.btnNLAdjustment.PerformClick()
+        Assert.True(n.Visible)
+        n.txtTableSizeUser.Text = "3"
+        Assert.Equal("4", n.txtTableSize.Text)
+        Dim btnRead() As Button = CType(GetType(frmNonLinearScaleAdjustment).GetField("btnRead", F).GetValue(n), Button())
+        For i As Integer = 1 To 3
+            mLink.SetLoad(100000 + 30000 * i)
+            Assert.True(Until(Function() m.DLED_A2D.Text.Trim() = CStr(100000 + 30000 * i)))
+            btnRead(i).PerformClick()
+            Assert.True(Until(Function() n.LbLA2Dpoints(i).Text = CStr(100000 + 30000 * i)))
+            n.txtWGTreal(i).Text = {"303", "606", "900"}(i - 1)
+        Next
+        ' The card's weights are the linear calibration's (100 counts a kg); each point's gain is its real slope.
+        Assert.Equal({"0", "300", "600", "900"}, n.txtWGTcard.Take(4).Select(Function(t) t.Text).ToArray())
+        Assert.Equal({"0.0100000000", "0.0101000000", "0.0101000000", "0.0098000000"}, n.LbLGainPoints.Take(4).Select(Function(t) t.Text).ToArray())
+        ' The graph puts the marker of each point at (real, card).
+        Dim g As Lab = n.Graph
+        Assert.True(Until(Function() g.GrGraph.Controls.OfType(Of Label).Count(Function(c) c.Name.StartsWith("LbLWgtPoints") AndAlso c.Visible) = 3))
+        Dim mark3 As Control = g.GrGraph.Controls("LbLWgtPoints3")
+        Assert.Equal({CInt(g.picGraph.Left + g.GetPicWWgt(900)), CInt(g.picGraph.Top + g.GetPicHWgt(900))}, {mark3.Left, mark3.Top})
+        n.btnSavetoBoard.PerformClick()
+        Assert.True(Until(Function() n.btnSavetoBoard.Enabled = False AndAlso Not m.Flag_SaveToBoard_NLCParameters AndAlso n.txtWGTreal(1).Enabled, 30000))
+        Assert.Equal({"4", "100000", "130000", "160000", "190000", "0.01", "0.0101", "0.0101", "0.0098"}, Board(1130, 1131, 1132, 1133, 1134, 1141, 1142, 1143, 1144))
+        ' Undo brings back the board's table.
+        n.txtWGTreal(2).Text = "700"
+        Assert.True(n.btnSavetoBoard.Enabled)
+        n.btnUndo.PerformClick()
+        Assert.Equal({"303", "606", "900", "False"}, {n.txtWGTreal(1).Text, n.txtWGTreal(2).Text, n.txtWGTreal(3).Text, CStr(n.btnSavetoBoard.Enabled)})
+        Assert.Empty(mBoxes)
+    End Sub
+
 End Class
