@@ -574,6 +574,8 @@ Partial Public Class frm_LCIC_4CH_CALIB
             Init_cW_NLC_A2Dpoints()
             Read_NLC_TableSize(strForm, StepSize)
         End If
+        ' The reference calibration for Fast Digital Calibration: its check box shows when the board holds one.
+        Read_SIM_CALIBRATION()
 
 
     End Sub

@@ -635,6 +635,7 @@ Again101:
                     ParamLockPW.Update_PW_Timeout()
                     DisableButtonsAfterSaveLib(False)
                     Lib_Calib_Form.Hide()
+                    Save_Calibration_Flag = False
                     Try_Save_To_Bord = ciFlag_StartZeroNLSAStatus
                     Exit Function
                 End If

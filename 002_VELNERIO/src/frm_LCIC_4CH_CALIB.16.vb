@@ -575,7 +575,7 @@ Get_Right_To_Save_again:
             If IsNumeric2(txtCalibCounter.Text) Then
                 icounter = CType(txtCalibCounter.Text, Integer)
                 Write_LCIC_WIM_6(sW9_CalibNumber_CH(giCurChan) & CStr(icounter) & vbCr, _
-                sR9_CalibNumber_CH(giCurChan), LbLCounterD, "000000", Response, ProgressBar1)
+                sA9_CalibNumber_CH(giCurChan), LbLCounterD, "000000", Response, ProgressBar1)
                 txtCalibCounter.BackColor = Color.White
             Else
             End If

@@ -52,7 +52,7 @@ Public Class VelnerioToolTests
         End If
         If mLink IsNot Nothing Then mLink.Dispose()
         Environment.CurrentDirectory = mOldDir
-        If Environment.GetEnvironmentVariable("KEEP") Is Nothing Then Directory.Delete(Path.GetDirectoryName(mRun), True)
+        Directory.Delete(Path.GetDirectoryName(mRun), True)
     End Sub
 
     ''' <summary>Starts the wizard on a WIM card (V3.128) and picks channel 1, as VelnerioJobTests does.</summary>
@@ -145,8 +145,10 @@ Public Class VelnerioToolTests
         Assert.True(Until(Function() Not lf.Visible AndAlso Not m.Flag_Try_To_save_Calib_From_Library, 30000))
         Assert.Equal({"1500", "5529966", "27443"}, Board(1004, 1024, 1025))
         Assert.Equal({Messages.cAreUsureUwant2Calibrate, Messages.sSuccessInCalibration & vbCrLf & Messages.sClickOK_toContinue}, mBoxes.Skip(4).ToArray())
-        ' Delete: the library again from step 2.
+        ' Back at step 1 the main loop reads the weights again; then the library again from step 2, to delete.
         m.btnBack.PerformClick()
+        mLink.SetLoad(105000)
+        Assert.True(Until(Function() m.DLED_Weight.Text.Trim() = "50"))
         m.btnNext.PerformClick()
         m.btnLibrary.PerformClick()
         Assert.True(lf.Visible)
@@ -166,7 +168,8 @@ Public Class VelnerioToolTests
         n.txtTableSizeUser.Text = "3"
         Assert.Equal("4", n.txtTableSize.Text)
         Dim btnRead() As Button = CType(GetType(frmNonLinearScaleAdjustment).GetField("btnRead", F).GetValue(n), Button())
-        For i As Integer = 1 To 3
+        For k As Integer = 1 To 3
+            Dim i As Integer = k
             mLink.SetLoad(100000 + 30000 * i)
             Assert.True(Until(Function() m.DLED_A2D.Text.Trim() = CStr(100000 + 30000 * i)))
             btnRead(i).PerformClick()
@@ -190,6 +193,113 @@ Public Class VelnerioToolTests
         n.btnUndo.PerformClick()
         Assert.Equal({"303", "606", "900", "False"}, {n.txtWGTreal(1).Text, n.txtWGTreal(2).Text, n.txtWGTreal(3).Text, CStr(n.btnSavetoBoard.Enabled)})
         Assert.Empty(mBoxes)
+    End Sub
+
+    <Fact>
+    Public Sub Job7_fast_digital_calibration_writes_mV_V_zero_balance_and_the_zero_and_gain_they_give()
+        Start_Program()
+        m.btnNext.PerformClick()
+        Assert.True(m.ChkFast_digital_calibration.Visible)
+        mAnswers.Enqueue("Yes")
+        GetType(Control).GetMethod("OnClick", F).Invoke(m.ChkFast_digital_calibration, {EventArgs.Empty})
+        Assert.True(m.ChkFast_digital_calibration.Checked)
+        Assert.True(m.txtLoadCellmV_V_REAL.Visible And m.txtZeroBalance_REAL.Visible)
+        m.txtLoadCellmV_V_REAL.Text = "2.5" : m.txtZeroBalance_REAL.Text = "1"
+        Assert.True(Until(Function() m.btnNext.Enabled))
+        mAnswers.Enqueue("Yes") : mAnswers.Enqueue("No")
+        m.btnNext.PerformClick()
+        Assert.True(Until(Function() mBoxes.Count = 3 AndAlso m.btnCancel.Enabled, 30000))
+        ' Reference 2 mV/V, zero 100000, gain 0.01, 1000 kg; now 2.5 mV/V, 1 % of 2000 kg's counts:
+        ' zero 100000 + 0.01 x 250000, gain 0.01 x 2 / 2.5.
+        Assert.Equal({"2.5", "1", "22", "102500", "0.008"}, Board(21, 26, 22, 1006, 1007))
+        Assert.Equal({"Load CellmV_V: 2.5", "Zero Balance: 1"}, File.ReadAllLines(L.Full_Library_Dir_name & "\Ch1.Lbr").Skip(10).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Job9_staff_file_Ctrl_S_at_step_5_writes_serial_number_and_counter_and_the_reference_calibration()
+        File.WriteAllText("Serial_Number.txt", "Dana from VELLENO" & vbCrLf)
+        Start_Program()
+        m.btnNext.PerformClick() : m.btnNext.PerformClick() : m.btnSkip.PerformClick() : m.btnSkip.PerformClick()
+        Assert.True(Until(Function() m.CurStep = 5))
+        GetType(frm_LCIC_4CH_CALIB).GetMethod("OnKeyDown", F).Invoke(m, {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Assert.True(m.Gr_SerialNumber.Visible)
+        m.txtSerialNumber.Text = "SN12345" : m.txtCalibCounter.Text = "7"
+        m.btnSerialNumber.PerformClick()
+        Assert.True(Until(Function() m.btnSerialNumber.Enabled))
+        ' 3 characters a word ("SN1" = &amp;H534E31), a zero word after them; the lock word 965 closed again.
+        Assert.Equal({"5459505", "3289908", "53", "0", "12345", "7"}, Board(966, 967, 968, 969, 965, 1009))
+        Assert.Equal({"SN12345", "000007"}, {m.LbLSerialNumberD.Text, m.LbLCounterD.Text})
+        ' Reference calibration: the current one with the load cell output entered, saved with the calibration.
+        GetType(Control).GetMethod("OnClick", F).Invoke(m.ChkSIM_CALIB, {EventArgs.Empty})
+        Assert.True(m.txtLoadCellOutput_SIM.Visible)
+        m.txtLoadCellOutput_SIM.Text = "1.8"
+        Assert.True(m.btnNext.Enabled)
+        mAnswers.Enqueue("Yes") : mAnswers.Enqueue("No")
+        m.btnNext.PerformClick()
+        Assert.True(Until(Function() m.LbLNext.Text = Messages.csAfterCalibration AndAlso m.btnBack.Enabled, 30000))
+        Assert.Equal({"1.8", "1", "2000", "1000", "12", "100000", "0.01", "7", "7"}, Board(31, 32, 33, 34, 35, 36, 37, 39, 1009))
+        Assert.DoesNotContain("ex=", File.ReadAllText("LogFile.txt"))
+    End Sub
+
+    ''' <summary>A wizard window that has not started (no board), the main window of the forms it opens.</summary>
+    Private Sub Bare()
+        m = New frm_LCIC_4CH_CALIB
+        V.Master_M_Form = m : V.zast2 = New frmWelcome
+        V.Init_Resolution()
+        LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = True
+        L.Full_Library_Dir_name = CurDir() & "\Library"
+        m.txtMaximumLoad.Text = "1000" : m.txtLoadCellsCapacity.Text = "2000" : m.CbxResolution.Text = "1" : m.Cbx_Unit.Text = "kg"
+        User()
+    End Sub
+
+    <Fact>
+    Public Sub Rule_a_library_file_holds_the_calibration_and_a_check_sum_of_its_values()
+        Bare()
+        m.txtCalib_Name.Text = "Silo" : m.CbxLoadCellmV_V.Text = "3" : m.CbxResolution.Text = "0.5"
+        m.Zero_A2D_Final = 100500 : m.Gain_Final = "0.008"
+        Directory.CreateDirectory(L.Full_Library_Dir_name)
+        Dim sFile As String = L.Full_Library_Dir_name & "\Silo.Lbr"
+        m.Save_Calib_2_Library(sFile)
+        ' Indexes for mV/V (3 = item 3), resolution (0.5 = 11) and unit (kg = 1); the sum codes their values in that order.
+        Assert.Equal({"Calib_Name, Silo", "Calib_LoadCellmV_V, 3", "Full Load Cell(s) Capacity, 2000", "Maximum Applied Capacity, 1000",
+                      "Resolution, 11", "ZeroA2D, 100500", "Gain, 0.008", "Unit, 1", "LibraryCheckSum, " & m.Get_Check_Sum_4_Library("32000100011100500" & "0.0081"), "IMS"},
+                     File.ReadAllLines(sFile))
+        Assert.True(File.GetAttributes(sFile).HasFlag(FileAttributes.ReadOnly))
+        V.Lib_Calib_Form = New Lib_CalibForm
+        V.Lib_Calib_Form.Read_Lib_Calib_form()
+        V.Lib_Calib_Form.lstFiles.SelectedIndex = 0
+        Assert.True(V.Lib_Calib_Form.btnSaveToBoard.Enabled)
+        Assert.Contains("Zero A/D: 100500", V.Lib_Calib_Form.txtDetails.Text)
+        ' A value changed by hand no longer fits the sum: the file can't be applied.
+        File.SetAttributes(sFile, FileAttributes.Normal)
+        File.WriteAllText(sFile, File.ReadAllText(sFile).Replace("ZeroA2D, 100500", "ZeroA2D, 100600"))
+        V.Lib_Calib_Form.Read_Lib_Calib_form()
+        V.Lib_Calib_Form.lstFiles.SelectedIndex = 0
+        Assert.False(V.Lib_Calib_Form.btnSaveToBoard.Enabled)
+        Assert.Equal("This file is damaged: its check sum does not fit its values.", V.Lib_Calib_Form.txtDetails.Text)
+    End Sub
+
+    <Theory>
+    <InlineData("0 100 200 300", 0.1F, False)>
+    <InlineData("0 100 250 300", 0.1F, True)>
+    <InlineData("0 130 200 300", 0.1F, True)>
+    <InlineData("0 100 250 300", 0.6F, False)>
+    <InlineData("0 100 250 300", 0F, False)>
+    Public Sub Rule_a_non_linear_table_is_refused_where_a_rows_slope_deviates_more_than_the_boards_limit(ByVal sCard As String, ByVal fMaxSlope As Single, ByVal bRefused As Boolean)
+        Bare()
+        Dim n As New frmNonLinearScaleAdjustment
+        GetType(frm_LCIC_4CH_CALIB).GetField("frm_NonLinearScaleAdjustment", F).SetValue(m, n)
+        m.fNLC_MaxSlope = fMaxSlope
+        n.txtTableSizeUser.Text = "3"
+        For i As Integer = 0 To 3
+            n.txtWGTreal(i).Text = CStr(100 * i)
+        Next
+        For i As Integer = 0 To 3
+            n.txtWGTcard(i).Text = sCard.Split(" "c)(i)
+        Next
+        Assert.Equal(bRefused, m.IsInvalidTangTest())
+        Assert.Equal(If(bRefused, 1, 0), mBoxes.Count)
+        If bRefused Then Assert.StartsWith("The slope produced by the yellowed row", mBoxes(0))
     End Sub
 
 End Class
