@@ -117,7 +117,16 @@ Partial Public Class frm_LCIC_4CH_CALIB
         GrChannel2.Text = "Ch#2 Weight, " & sCur_Unit
         Dim strShowAllChannels As String = "Click to show all channels"
         Dim strCurrentReading As String = "Click to show active channel"
+        cmShowAllChannalsWgt.MenuItems.Clear()
+        cmShowAllChannalsWgt.MenuItems.Add(strShowAllChannels, AddressOf ShowAllChannels_Click)
+        toolTip1.SetToolTip(GrShowAllChannels, strCurrentReading)
+    End Sub
 
+    ''' <summary>The item of the current reading's right-click menu: the weights of all channels, polled by the main loop.</summary>
+    Private Sub ShowAllChannels_Click(sender As System.Object, e As System.EventArgs)
+        GrShowAllChannels.Visible = True
+        GrCurrentReading.Visible = False
+        Flag_ReadWeightOfAllChanals = True
     End Sub
 
     ''' <summary>

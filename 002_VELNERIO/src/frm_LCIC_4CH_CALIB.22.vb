@@ -252,4 +252,89 @@ SendV:
         Do_current_protocoll("Filter = " & LBLWork.Text)
     End Sub
 
+    ''' <summary>
+    ''' One item "RS485->n" for each address the scan found (ticked in the address window); the
+    ''' address in use is checked and disabled. The port dialog calls it after the scan.
+    ''' </summary>
+    Public Sub CreateItemsForConMenu()
+        Dim iChecked As Integer = -1
+        iPrev_RS485Address = iFirstRS485Address
+        For j As Integer = 0 To 63
+            If F_SEL_RS485Address.ChkLstbxRS485Address.GetItemCheckState(j) = CheckState.Checked Then
+                MenuItem64(j) = New MenuItem("RS485->" & (j + 1))
+                ContextMenuSelectAddress.MenuItems.Add(MenuItem64(j))
+                If j + 1 = iFirstRS485Address Then iChecked = j
+                AddHandler MenuItem64(j).Click, AddressOf SelectRS485address_Click
+            End If
+        Next
+        If iChecked >= 0 Then
+            MenuItem64(iChecked).Enabled = False
+            MenuItem64(iChecked).Checked = True
+            iPrev_RS485Address = iChecked + 1
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Switches to the board of the address picked ("RS485->n") and reads its calibration. An
+    ''' address that does not answer, or answers as no LCIC-4CH, leaves the previous one active.
+    ''' Ignored while suspended.
+    ''' </summary>
+    Private Sub SelectRS485address_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMenuItem1.Click
+        Dim sAddress As String = sender.Text.Substring(sender.Text.IndexOf("RS485->") + 7)
+        Update_PW_Timeout()
+        If btnSuspendResume.Text = CommonMessages.csResume Then Exit Sub
+        ' The main loop waits: the reads below pump messages while they wait for the board.
+        TimerMainLoop.Enabled = False
+        Try
+            If ActivateNewAddress_New(CInt(sAddress)) = 0 Then
+                sFirstRS485Address = sAddress
+                Show_No_response_from_address()
+                Exit Sub
+            End If
+            iEnd1_or_Ignore0 = 0
+            Dim iAns As Integer = Is_theBoard_in_Gen_Mode()
+            iEnd1_or_Ignore0 = 1
+            If iAns = 0 Then
+                ActivateNewAddress_New(iPrev_RS485Address)
+                Exit Sub
+            End If
+            New_address_Flag = True
+            MenuItem64(iPrev_RS485Address - 1).Enabled = True
+            MenuItem64(iPrev_RS485Address - 1).Checked = False
+            iFirstRS485Address = CInt(sAddress)
+            CurrRS485Address = iFirstRS485Address
+            MenuItem64(iFirstRS485Address - 1).Enabled = False
+            MenuItem64(iFirstRS485Address - 1).Checked = True
+            iPrev_RS485Address = iFirstRS485Address
+            DisableContextMenu(False)
+            Read_All_Calib_Parameters(2)
+            Update_RS485Address(iFirstRS485Address)
+            DisableContextMenu(True)
+        Catch ex As Exception
+            DoStop()
+        Finally
+            TimerMainLoop.Enabled = True
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Suspend: the main loop closes the port, so another program can use the board. Resume: the
+    ''' main loop opens it again (Do_Suspend_Resune), and the prompt shown before comes back.
+    ''' </summary>
+    Private Sub btnSuspendResume_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSuspendResume.Click
+        If btnSuspendResume.Text = CommonMessages.csSuspend Then
+            btnSuspendResume.Text = CommonMessages.csResume
+            toolTip1.SetToolTip(btnSuspendResume, CommonMessages.csClickResume2reconnectThisAppL1 & vbCr & CommonMessages.csClickResume2reconnectThisAppL2)
+            PrevLbLNext_Text = LbLNext.Text
+            Port_Stop_Flag = True
+            Port_Cont_Flag = False
+        Else
+            btnSuspendResume.Text = CommonMessages.csSuspend
+            toolTip1.SetToolTip(btnSuspendResume, CommonMessages.csClickSuspend2runOtherAppl)
+            Port_Stop_Flag = False
+            Port_Cont_Flag = True
+        End If
+        DisableContextMenu(Port_Cont_Flag)
+    End Sub
+
 End Class

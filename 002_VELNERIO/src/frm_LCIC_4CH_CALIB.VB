@@ -210,7 +210,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
     Private Cmd_n_FName As String
     Private Library_File_name As String
 
-    Friend MenuItem64() As System.Windows.Forms.MenuItem
+    Public MenuItem64() As System.Windows.Forms.MenuItem
     Friend MenuLang() As MenuItem
 
     '********************************LCIC-4CHv************************************

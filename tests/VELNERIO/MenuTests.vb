@@ -1,0 +1,262 @@
+Imports System.IO
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+Imports VELNERIO
+Imports P = LORRALOR.ParamLockPW
+Imports CM = LORRALOR.CommonMessages
+Imports V = VELNERIO.GlobalConsts
+Imports L = LORRALOR.GlobalConsts
+
+''' <summary>
+''' Issue 7's password, RS-485 address, suspend, language and all-channels jobs of the calibration
+''' wizard, started as VelnerioJobTests starts it (OnCreateMainForm, then the first Activated) with
+''' the controller stand-in behind COM3. A timer plays the user: the splash, the channel, the
+''' warning's OK, the password window (the words of mWords, "|" between the words typed in turn;
+''' OK when it is enabled, else Cancel) and the message boxes (their texts go to mBoxes).
+''' </summary>
+<Collection("PortDialog")>
+Public Class VelnerioMenuTests
+    Implements IDisposable
+
+    Private Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+    Private ReadOnly mOldDir As String = Environment.CurrentDirectory
+    Private ReadOnly mRun As String = Path.Combine(Path.GetTempPath(), "velmenu" & Guid.NewGuid().ToString("N"), "bin")
+    Private ReadOnly mWatchdog As New Threading.Timer(Sub(o) Environment.Exit(3), Nothing, 170000, Threading.Timeout.Infinite)
+    Private ReadOnly mLang() As String = {CM.sLangDir, CM.sFull_Path_Lang_txt}
+    Private mLink As ControllerLink
+    Private mUser As Timer
+    Private m As frm_LCIC_4CH_CALIB
+    Private ReadOnly mBoxes As New List(Of String)
+    Private ReadOnly mWords As New Queue(Of String)
+    ''' <summary>Each word typed into the password window and whether OK was then enabled.</summary>
+    Private ReadOnly mTyped As New List(Of String)
+
+    Public Sub New()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If f.GetType().Assembly IsNot GetType(frm_LCIC_4CH_CALIB).Assembly Then f.Dispose()
+        Next
+        Directory.CreateDirectory(mRun)
+        Environment.CurrentDirectory = mRun
+        L.Appldir = mRun
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mWatchdog.Dispose()
+        If mUser IsNot Nothing Then mUser.Dispose()
+        L.MasterForm_Flag = True
+        If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
+        P.iStartTimeCurrentPassword = 0
+        CM.LangDirs = {} : CM.sLangDir = mLang(0) : CM.sFull_Path_Lang_txt = mLang(1) : CM.sStart_Lang = "ENGLISH"
+        If L.F_SEL_RS485Address IsNot Nothing Then L.F_SEL_RS485Address.Dispose() : L.F_SEL_RS485Address = Nothing
+        If m IsNot Nothing Then
+            m.TimerMainLoop.Enabled = False
+            m.TimerPasswordTimeout.Enabled = False
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                If Not TypeOf f Is FrmSelectChannel Then f.Dispose()
+            Next
+            m.Dispose()
+        End If
+        If mLink IsNot Nothing Then mLink.Dispose()
+        Environment.CurrentDirectory = mOldDir
+        Directory.Delete(Path.GetDirectoryName(mRun), True)
+    End Sub
+
+    ''' <summary>Starts the wizard on a card with the given stand-in options; the user picks channel 1.</summary>
+    Private Sub Start_Program(ByVal ParamArray options() As String)
+        mLink = New ControllerLink(3, options)
+        mLink.SetLoad(100000, 100000, 100000, 100000)
+        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
+        L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
+        L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
+        P.iPARAM_LOCK_Status = 0 : P.Flag_PARAM_LOCK_CORRECT_PW = False
+        Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
+        app.GetType().GetMethod("OnCreateMainForm", F).Invoke(app, Nothing)
+        m = V.Master_M_Form
+        User()
+        m.Show()
+        Assert.True(Until(Function() m.CurStep = 1 AndAlso m.Visible AndAlso m.TimerMainLoop.Enabled, 60000))
+    End Sub
+
+    Private Sub User()
+        mUser = New Timer With {.Interval = 100}
+        AddHandler mUser.Tick,
+            Sub()
+                If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
+                Dim dlg As FrmSelectChannel = Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)
+                If dlg IsNot Nothing AndAlso dlg.btnChannels(1) IsNot Nothing Then dlg.btnChannels(1).PerformClick()
+                If V.zast2.btnOk.Visible AndAlso Not L.Zast_Close_Flag Then V.zast2.btnOk.PerformClick()
+                Dim pw As LORRALOR.FrmPassword = Application.OpenForms.OfType(Of LORRALOR.FrmPassword)().FirstOrDefault(Function(f) f.Visible)
+                If pw IsNot Nothing Then
+                    For Each sWord As String In If(mWords.Count > 0, mWords.Dequeue(), "").Split("|"c)
+                        pw.txtPassword.Text = sWord
+                        mTyped.Add(sWord & " " & pw.btnOK_Password.Enabled)
+                    Next
+                    If pw.btnOK_Password.Enabled Then pw.btnOK_Password.PerformClick() Else pw.btnCancel.PerformClick()
+                End If
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
+                If box IsNot Nothing Then
+                    mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
+                    box.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Last().PerformClick()
+                End If
+            End Sub
+        mUser.Start()
+    End Sub
+
+    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
+        Dim limit As Date = Now.AddMilliseconds(ms)
+        While Not cond() AndAlso Now < limit
+            L.Delay(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Function Invoke(ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(frm_LCIC_4CH_CALIB).GetMethod(sName, F).Invoke(m, args)
+    End Function
+
+    Private Sub Key(ByVal k As Keys)
+        Invoke("OnKeyDown", New KeyEventArgs(k))
+    End Sub
+
+    Private Function Weight() As String
+        Return m.DLED_Weight.Text.Trim()
+    End Function
+
+    <Fact>
+    Public Sub Job3_a_locked_board_asks_for_its_password_and_the_right_one_unlocks_until_the_countdown_ends()
+        mWords.Enqueue("")   ' the start asks: Cancel
+        Start_Program("--password", "secret")
+        Assert.Equal({3, 1}, {P.iPARAM_LOCK_Status, mTyped.Count})
+        Assert.Equal(V.cNext1_NO_PW, m.LbLNext.Text)
+        Assert.False(m.txtCalib_Name.Enabled)
+        mWords.Enqueue("secreT|secret")
+        Key(Keys.Control Or Keys.P)
+        Assert.Equal({" False", "secreT False", "secret True"}, mTyped.ToArray())
+        Assert.True(P.Flag_PARAM_LOCK_CORRECT_PW And m.txtCalib_Name.Enabled)
+        Assert.Equal(2, P.iPARAM_LOCK_Status)
+        Assert.True(Until(Function() m.LbLTimeoutMessage.Text.StartsWith("Parameters stay unlocked for 1")))
+        ' Three minutes later: the main loop asks again, and Cancel locks the board.
+        P.iStartTimeCurrentPassword = V.GetTickCount() - 180001
+        Assert.True(Until(Function() mTyped.Count = 4))
+        Assert.Equal(3, P.iPARAM_LOCK_Status)
+        Assert.False(P.Flag_PARAM_LOCK_CORRECT_PW Or m.txtCalib_Name.Enabled)
+        Assert.Empty(mBoxes)
+    End Sub
+
+    ''' <summary>A wizard window that has not started: the countdown alone.</summary>
+    <Fact>
+    Public Sub Rule_the_password_holds_for_its_timeout_from_the_last_activity()
+        m = New frm_LCIC_4CH_CALIB
+        User()
+        P.sCurrentBoardPassWord = "secret" : P.iPARAM_LOCK_Status = 2 : P.Flag_PARAM_LOCK_CORRECT_PW = True
+        P.iStartTimeCurrentPassword = V.GetTickCount() - 179000
+        Invoke("TimerPasswordTimeout_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal("Parameters stay unlocked for 1 seconds", m.LbLTimeoutMessage.Text)
+        m.Password_Timeout_Test()
+        Assert.Empty(mTyped)
+        ' Any activity starts the countdown again.
+        P.Update_PW_Timeout()
+        Invoke("TimerPasswordTimeout_Tick", Nothing, EventArgs.Empty)
+        Assert.Equal("Parameters stay unlocked for 180 seconds", m.LbLTimeoutMessage.Text)
+        P.iStartTimeCurrentPassword = V.GetTickCount() - 180001
+        m.Password_Timeout_Test()
+        Assert.Equal({" False"}, mTyped.ToArray())
+        Assert.Equal({3, 0}, {P.iPARAM_LOCK_Status, P.iStartTimeCurrentPassword})
+        ' A board without a password ("_____") has no countdown.
+        P.sCurrentBoardPassWord = "_____" : P.iStartTimeCurrentPassword = V.GetTickCount() - 180001
+        m.Password_Timeout_Test()
+        Assert.Single(mTyped)
+    End Sub
+
+    <Fact>
+    Public Sub Job4_the_right_click_menu_switches_the_RS485_address_and_names_one_that_does_not_answer()
+        Start_Program()
+        ' The address scan of the port dialog found boards 3, 7 and 9; board 3 is in use.
+        L.F_SEL_RS485Address = New LORRALOR.FrmRS485Address
+        L.iFirstRS485Address = 3
+        L.F_SEL_RS485Address.AddressesScanning("*3" & vbCr & "*7" & vbCr & "*9" & vbCr)
+        m.CreateItemsForConMenu()
+        Assert.Same(m.ContextMenuSelectAddress, m.ContextMenu)
+        Assert.Equal({"RS485->3", "RS485->7", "RS485->9"}, m.ContextMenuSelectAddress.MenuItems.Cast(Of MenuItem)().Select(Function(i) i.Text).ToArray())
+        Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(2).Enabled)
+        ' The stand-in's card now answers address 7 only.
+        m.TimerMainLoop.Enabled = False
+        Invoke("Write_LCIC_WIM_6", "W301" & vbCr & "7" & vbCr, "301", m.LBLWork, "0", "", m.ProgressBar1)
+        m.MenuItem64(8).PerformClick()
+        Assert.Equal({"No response from RS485 address 9." & vbCrLf & "Please select another address."}, mBoxes.ToArray())
+        Assert.Equal(3, L.iFirstRS485Address)
+        Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(8).Checked)
+        m.MenuItem64(6).PerformClick()
+        Assert.Equal(7, L.iFirstRS485Address)
+        Assert.True(m.MenuItem64(6).Checked And Not m.MenuItem64(6).Enabled And m.MenuItem64(2).Enabled And Not m.MenuItem64(2).Checked)
+        Assert.EndsWith("(RS485 address = 7)", m.GrCurrentReading.Text)
+        Assert.True(m.TimerMainLoop.Enabled)
+        mLink.SetLoad(104000)
+        Assert.True(Until(Function() Weight() = "40"))
+        Assert.Single(mBoxes)
+    End Sub
+
+    <Fact>
+    Public Sub Job5_Suspend_releases_the_port_and_Resume_takes_it_back()
+        Start_Program()
+        Key(Keys.Control Or Keys.I)
+        Assert.True(m.btnSuspendResume.Visible)
+        m.btnSuspendResume.PerformClick()
+        Assert.Equal("Resume", m.btnSuspendResume.Text)
+        Until(Function() False, 1000)
+        Assert.Throws(Of ApplicationException)(Sub() L.m_CommPort.ReadCOM(1))
+        ' Another program has the board meanwhile.
+        Dim other As New LORRALOR.COMport_DirectUSB()
+        other.Open(3, 115200, 8, LORRALOR.COMport_DirectUSB.DataParity.Parity_None, LORRALOR.COMport_DirectUSB.DataStopBit.StopBit_1, 4096)
+        other.WriteCOM("V")
+        Dim n As Integer = other.ReadCOM(30)
+        Assert.Contains("LCIC-4CH", other.InputStreamString.Substring(0, n))
+        other.Close()
+        mLink.SetLoad(110000)
+        Until(Function() False, 1500)
+        Assert.Equal("0", Weight())
+        m.btnSuspendResume.PerformClick()
+        Assert.Equal("Suspend", m.btnSuspendResume.Text)
+        Assert.True(Until(Function() Weight() = "100"))
+    End Sub
+
+    <Fact>
+    Public Sub Job6_Ctrl_L_shows_the_language_menu_and_a_choice_is_kept_for_the_next_start()
+        Directory.CreateDirectory(Path.Combine(mRun, "Languages", "ENGLISH"))
+        Directory.CreateDirectory(Path.Combine(mRun, "Languages", "DEUTSCH"))
+        CM.sLangDir = mRun & "\Languages\"
+        CM.sFull_Path_Lang_txt = mRun & "\Language.txt"
+        Start_Program()
+        Assert.False(m.btnLang.Visible)
+        Key(Keys.Control Or Keys.L)
+        Assert.True(m.btnLang.Visible)
+        Dim items() As MenuItem = m.CMLang.MenuItems.Cast(Of MenuItem)().OrderBy(Function(i) i.Text).ToArray()
+        Assert.Equal({"DEUTSCH", "ENGLISH"}, items.Select(Function(i) i.Text).ToArray())
+        items(0).PerformClick()
+        Assert.Equal("DEUTSCH", File.ReadAllText(Path.Combine(mRun, "Language.txt")).Trim())
+        Assert.True(items(0).Checked And Not items(1).Checked)
+        Assert.Equal({CM.MsgLangChanged}, mBoxes.ToArray())
+        ' The language the program started with needs no notice.
+        items(1).PerformClick()
+        Assert.Equal("ENGLISH", File.ReadAllText(Path.Combine(mRun, "Language.txt")).Trim())
+        Assert.Single(mBoxes)
+    End Sub
+
+    <Fact>
+    Public Sub Job8_the_current_reading_menu_shows_the_weights_of_all_channels_and_a_click_hides_them()
+        Start_Program()
+        mLink.SetLoad(105000, 107000)
+        Assert.Same(m.cmShowAllChannalsWgt, m.GrCurrentReading.ContextMenu)
+        Assert.False(m.GrShowAllChannels.Visible)
+        m.cmShowAllChannalsWgt.MenuItems.Cast(Of MenuItem)().Single(Function(i) i.Text = "Click to show all channels").PerformClick()
+        Assert.True(m.GrShowAllChannels.Visible And Not m.GrCurrentReading.Visible)
+        Assert.True(Until(Function() CDbl(m.LED_Chan1Wgt.Text) = 50 And CDbl(m.LED_Chan2Wgt.Text) = 70))
+        GetType(Control).GetMethod("OnClick", F).Invoke(m.GrShowAllChannels, {EventArgs.Empty})
+        Assert.True(m.GrCurrentReading.Visible And Not m.GrShowAllChannels.Visible)
+        mLink.SetLoad(106000, 107000)
+        Assert.True(Until(Function() Weight() = "60"))
+        Assert.Equal(50, CDbl(m.LED_Chan1Wgt.Text))
+    End Sub
+
+End Class
