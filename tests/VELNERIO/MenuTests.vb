@@ -205,7 +205,7 @@ Public Class VelnerioMenuTests
         m.btnSuspendResume.PerformClick()
         Assert.Equal("Resume", m.btnSuspendResume.Text)
         Until(Function() False, 1000)
-        Assert.Throws(Of ApplicationException)(Sub() L.m_CommPort.ReadCOM(1))
+        Assert.Equal("Please initialize and open port before using this method", Assert.Throws(Of ApplicationException)(Sub() L.m_CommPort.ReadCOM(1)).Message)
         ' Another program has the board meanwhile.
         Dim other As New LORRALOR.COMport_DirectUSB()
         other.Open(3, 115200, 8, LORRALOR.COMport_DirectUSB.DataParity.Parity_None, LORRALOR.COMport_DirectUSB.DataStopBit.StopBit_1, 4096)
@@ -216,6 +216,12 @@ Public Class VelnerioMenuTests
         mLink.SetLoad(110000)
         Until(Function() False, 1500)
         Assert.Equal("0", Weight())
+        ' The port cannot be opened again (here: gone): the program stays suspended and says the board is busy.
+        File.Move("COM3", "COM3.away")
+        m.btnSuspendResume.PerformClick()
+        Assert.True(Until(Function() m.btnSuspendResume.Text = "Resume"))
+        Assert.True(CBool(GetType(frm_LCIC_4CH_CALIB).GetField("Board_isBuzy_by_another_Application", F).GetValue(m)))
+        File.Move("COM3.away", "COM3")
         m.btnSuspendResume.PerformClick()
         Assert.Equal("Suspend", m.btnSuspendResume.Text)
         Assert.True(Until(Function() Weight() = "100"))
