@@ -46,7 +46,7 @@ Public Class VelnerioMenuTests
         If mUser IsNot Nothing Then mUser.Dispose()
         L.MasterForm_Flag = True
         If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
-        P.iStartTimeCurrentPassword = 0
+        P.iStartTimeCurrentPassword = 0 : P.iPARAM_LOCK_Status = 0 : P.Flag_PARAM_LOCK_CORRECT_PW = False : P.sCurrentBoardPassWord = ""
         CM.LangDirs = {} : CM.sLangDir = mLang(0) : CM.sFull_Path_Lang_txt = mLang(1) : CM.sStart_Lang = "ENGLISH"
         If L.F_SEL_RS485Address IsNot Nothing Then L.F_SEL_RS485Address.Dispose() : L.F_SEL_RS485Address = Nothing
         If m IsNot Nothing Then
