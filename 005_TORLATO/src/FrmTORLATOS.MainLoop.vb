@@ -78,6 +78,16 @@ Partial Public Class FrmTORLATOS
                 Get_Right_To_Save()
                 SimulatorForm.SaveToBoard_Simulator_Param()
             End If
+            ' General setpoints: read when their window opens, saved on its button.
+            If ReadFromBoard_SetPoints_Flag Then
+                ReadFromBoard_SetPoints_Flag = False
+                If SetpointForm IsNot Nothing Then Read_Setpoint_parameters()
+            End If
+            If SaveToBoard_SetPoints_Flag Then
+                SaveToBoard_SetPoints_Flag = False
+                Get_Right_To_Save()
+                If SetpointForm IsNot Nothing Then SaveToBoard_Setpoint_parameters()
+            End If
             If Flag_Save_Correction_Factor_table Then
                 Flag_Save_Correction_Factor_table = False
                 Get_Right_To_Save()

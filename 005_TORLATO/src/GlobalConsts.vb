@@ -124,6 +124,8 @@ Public Module GlobalConsts
     Public cSetpoint As String = "Setpoint"
     Public iWiMmodeIndication, iOldEnabledSPinWiMmode, iNewEnabledSPinWiMmode As Integer
     Public Flag_Read_Setpoint_parameters, Flag_SP_form_ready, ReadFromBoard_SetPoints_Flag As Boolean
+    ''' <summary>Set by the setpoint window's Save; the main loop saves.</summary>
+    Public SaveToBoard_SetPoints_Flag As Boolean
     ''' <summary>Output mode of output i at 10i, its setpoint at 11i; both default to 0.</summary>
     Public R_OutputMode() As String = {"", "R101" & cChar13, "R102" & cChar13, "R103" & cChar13, "R104" & cChar13}
     Public W_OutputMode() As String = {"", "W101" & cChar13, "W102" & cChar13, "W103" & cChar13, "W104" & cChar13}

@@ -8,8 +8,8 @@ Public Class frmSetPoints
     Friend ProgressBar1 As New ProgressBar With {.Left = 8, .Top = 236, .Width = 560, .Visible = False}
     Friend txtWork As New TextBox With {.Visible = False}
     Friend LbLWiM_modeIndication As New Label With {.Text = "WiM-mode Indication:", .Top = 204, .Width = 140}
-    Friend txtWiM_modeIndication As New TextBox With {.Top = 202, .Width = 40}
-    Friend ChkEnableGenSPinMode As New CheckBox With {.Text = "Enable General Setpoints in WiM-mode", .Top = 180, .Width = 300}
+    Friend WithEvents txtWiM_modeIndication As New TextBox With {.Top = 202, .Width = 40}
+    Friend WithEvents ChkEnableGenSPinMode As New CheckBox With {.Text = "Enable General Setpoints in WiM-mode", .Top = 180, .Width = 300}
     Friend WithEvents btnSaveToBord As New NineRays.Win.Widgets.MultimediaButton With {.Text = "Save to Controller", .Left = 8, .Top = 190, .Width = 140, .Height = 36}
     Friend toolTipSP As New ToolTip
     Friend lblErrMessage As New Label With {.Left = 8, .Top = 262, .Width = 560}
@@ -38,13 +38,14 @@ Public Class frmSetPoints
         For i As Integer = 1 To 4
             OUTSTR(i).GrOutput.Text = GrOutput_Txt.Replace("XXXXX", CStr(i))
         Next
-        Master_M_Form.Read_Setpoint_parameters()
+        ' The panels turn the mode codes 0/1 into their names only while active; the main loop reads.
         SPActive_Flag = True
+        ReadFromBoard_SetPoints_Flag = True
     End Sub
 
     ''' <summary>True when a panel holds an edited (grey) value.</summary>
     Public Function Are_data_changed() As Boolean
-        Dim b As Boolean = False
+        Dim b As Boolean = txtWiM_modeIndication.BackColor.Equals(Color.LightGray) Or ChkEnableGenSPinMode.BackColor.Equals(Color.LightGray)
         For i As Integer = 1 To 4
             b = b Or OUTSTR(i).txtSetpoint.BackColor.Equals(Color.LightGray) Or OUTSTR(i).CbxOutputMode.BackColor.Equals(Color.LightGray)
         Next
@@ -52,22 +53,47 @@ Public Class frmSetPoints
         Return b
     End Function
 
-    ''' <summary>Range check of a setpoint box, done by the main form's check.</summary>
+    ''' <summary>
+    ''' Range check of a setpoint box, done by the main form's check (which disables this window too);
+    ''' its message shows here, and an invalid box stays the only one enabled.
+    ''' </summary>
     Public Function Txt_box_Changed(ByVal sender As Object, ByVal Min As Single, ByVal max As Single, ByVal OldValue As Single) As Boolean
-        Return Master_M_Form.Txt_box_Changed(sender, Min, max, OldValue)
+        Dim bOK As Boolean = Master_M_Form.Txt_box_Changed(sender, Min, max, OldValue)
+        lblErrMessage.Text = Master_M_Form.lblErrMessage.Text
+        Ctrl_InvalidParamControl_SP = If(bOK, Nothing, CType(sender, Control))
+        Do_txt_enabled(bOK)
+        If Not bOK Then Enabled = True : sender.Enabled = True : Do_Button_Enabled(btnSaveToBord, False)
+        Return bOK
     End Function
 
     Public Sub Do_txt_enabled(ByVal FT As Boolean)
         For i As Integer = 1 To 4
-            OUTSTR(i).txtSetpoint.Enabled = FT
+            OUTSTR(i).txtSetpoint.Enabled = FT And OUTSTR(i).CbxOutputMode.Text = cSetpoint
             OUTSTR(i).CbxOutputMode.Enabled = FT
         Next
         txtWiM_modeIndication.Enabled = FT
         ChkEnableGenSPinMode.Enabled = FT
     End Sub
 
+    ''' <summary>WiM-mode indication: the output (0 = none, 1-4) that shows the WiM mode.</summary>
+    Private Sub txtWiM_modeIndication_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtWiM_modeIndication.TextChanged
+        If Flag_Read_Setpoint_parameters Then Txt_box_Changed(sender, 0, 4, iWiMmodeIndication)
+    End Sub
+
+    ''' <summary>General setpoints in WiM mode: 10 = enabled, 0 = not.</summary>
+    Private Sub ChkEnableGenSPinMode_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ChkEnableGenSPinMode.Click
+        iNewEnabledSPinWiMmode = If(ChkEnableGenSPinMode.Checked, 10, 0)
+        ChkEnableGenSPinMode.BackColor = If(iNewEnabledSPinWiMmode = iOldEnabledSPinWiMmode, BackColor, Color.LightGray)
+        Are_data_changed()
+    End Sub
+
     Private Sub btnSaveToBord_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSaveToBord.Click
-        Master_M_Form.SaveToBoard_Setpoint_parameters()
+        SaveToBoard_SetPoints_Flag = True
+    End Sub
+
+    ''' <summary>No close while the main loop reads the setpoints into the panels.</summary>
+    Private Sub frmSetPoints_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = Flag_Before_Read_Board_SP
     End Sub
 
     Private Sub frmSetPoints_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed

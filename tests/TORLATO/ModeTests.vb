@@ -1,0 +1,104 @@
+Imports System.Linq
+Imports System.Reflection
+Imports Xunit
+Imports TORLATO
+Imports L = LORRALOR.GlobalConsts
+
+''' <summary>
+''' Issue 10's jobs 1-4: the setpoint, Output4, static-mode and simulator windows of the settings
+''' editor, started as TorlatoJobTests starts it; their reads and saves run in the main loop.
+''' </summary>
+<Collection("PortDialog")>
+Public Class TorlatoModeTests
+    Implements IDisposable
+
+    Private ReadOnly mJobs As New TorlatoJobTests
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mJobs.Dispose()
+    End Sub
+
+    ''' <summary>Lets the program run (its timers tick) until cond holds or ms pass.</summary>
+    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
+        Dim limit As Date = Now.AddMilliseconds(ms)
+        While Not cond() AndAlso Now < limit
+            L.Delay(50)
+        End While
+        Return cond()
+    End Function
+
+    Private Shared Function Field(ByVal sName As String) As Object
+        Return GetType(FrmTORLATOS).GetField(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Master_M_Form)
+    End Function
+
+    Private Shared Sub Click(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>A key typed into a box: its KeyPress, then the text the box then holds.</summary>
+    Private Shared Sub Type(ByVal c As Control, ByVal ch As Char)
+        GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyPressEventArgs(ch)})
+        c.Text = ch
+    End Sub
+
+    ''' <summary>One value of the controller, read as the program reads it.</summary>
+    Private Shared Function Board(ByVal iReg As Integer) As String
+        Dim s As String = ""
+        Master_M_Form.Read_LCIC_WIM("R" & iReg & vbCr, Master_M_Form.LBLWork, "0.###", s, "-1")
+        Return Master_M_Form.LBLWork.Text
+    End Function
+
+    <Fact>
+    Public Sub Job1_general_setpoints_are_read_changed_by_M_and_S_saved_and_read_back()
+        Dim m As FrmTORLATOS = mJobs.Start_Program(3)
+        m.MenuSetpoints.PerformClick()
+        Assert.True(Until(Function() Flag_SP_form_ready))
+        Dim sp As frmSetPoints = SetpointForm
+        Assert.Equal({"Manual", "Manual", "Manual", "Manual"}, OUTSTR.Skip(1).Select(Function(o) o.CbxOutputMode.Text))
+        Assert.Equal("Output 2", OUTSTR(2).GrOutput.Text)
+        Assert.False(OUTSTR(2).txtSetpoint.Enabled Or sp.btnSaveToBord.Enabled)
+        Type(OUTSTR(2).CbxOutputMode, "S"c)
+        Assert.Equal("Setpoint", OUTSTR(2).CbxOutputMode.Text)
+        Assert.Equal(Color.LightGray, OUTSTR(2).CbxOutputMode.BackColor)
+        Assert.True(OUTSTR(2).txtSetpoint.Enabled And sp.btnSaveToBord.Enabled)
+        OUTSTR(2).txtSetpoint.Text = "500"
+        Type(OUTSTR(3).CbxOutputMode, "S"c)
+        Type(OUTSTR(3).CbxOutputMode, "M"c)
+        Assert.Equal("Manual", OUTSTR(3).CbxOutputMode.Text)
+        sp.txtWiM_modeIndication.Text = "2"
+        Click(sp.ChkEnableGenSPinMode)
+        Click(sp.btnSaveToBord)
+        Assert.True(Until(Function() Not SaveToBoard_SetPoints_Flag And m.Enabled And Not m.ProgressBar1.Visible, 60000))
+        Assert.Equal({"1", "500", "0", "2", "10"}, {Board(102), Board(112), Board(103), Board(116), Board(121)})
+        Assert.Equal({"Setpoint", "500"}, {OUTSTR(2).CbxOutputMode.Text, OUTSTR(2).txtSetpoint.Text})
+        Assert.NotEqual(Color.LightGray, OUTSTR(2).CbxOutputMode.BackColor)
+        Assert.True(sp.ChkEnableGenSPinMode.Checked)
+        Assert.False(sp.btnSaveToBord.Enabled)
+    End Sub
+
+    ''' <summary>The rules of the setpoint panels: M/S switch the mode, a setpoint lies in [-100000, 100000].</summary>
+    <Fact>
+    Public Sub A_setpoint_out_of_range_is_refused_and_only_M_or_S_switch_the_mode()
+        mJobs.Start_Program(3).MenuSetpoints.PerformClick()
+        Assert.True(Until(Function() Flag_SP_form_ready))
+        Dim sp As frmSetPoints = SetpointForm
+        Type(OUTSTR(1).CbxOutputMode, "x"c)
+        Assert.Equal("Manual", OUTSTR(1).CbxOutputMode.Text)
+        Type(OUTSTR(1).CbxOutputMode, "s"c)
+        OUTSTR(1).txtSetpoint.Text = "100001"
+        Assert.Equal({Color.Yellow, Color.Red}, {OUTSTR(1).txtSetpoint.BackColor, OUTSTR(1).txtSetpoint.ForeColor})
+        Assert.Equal("Value out of range [-100000, 100000 ]", sp.lblErrMessage.Text)
+        Assert.Same(OUTSTR(1).txtSetpoint, sp.Ctrl_InvalidParamControl_SP)
+        Assert.False(OUTSTR(2).CbxOutputMode.Enabled Or sp.btnSaveToBord.Enabled)
+        Assert.True(OUTSTR(1).txtSetpoint.Enabled)
+        OUTSTR(1).txtSetpoint.Text = "1x"
+        Assert.Equal("Invalid data", sp.lblErrMessage.Text)
+        OUTSTR(1).txtSetpoint.Text = "-100000"
+        Assert.Equal(Color.LightGray, OUTSTR(1).txtSetpoint.BackColor)
+        Assert.True(OUTSTR(2).CbxOutputMode.Enabled And sp.btnSaveToBord.Enabled)
+        Assert.False(OUTSTR(2).txtSetpoint.Enabled)
+        sp.txtWiM_modeIndication.Text = "5"
+        Assert.Equal("Value out of range [0, 4 ]", sp.lblErrMessage.Text)
+    End Sub
+
+End Class
