@@ -48,12 +48,18 @@ Public Class TorlatoModeTests
         Return Master_M_Form.LBLWork.Text
     End Function
 
+    ''' <summary>The menu's General Setpoints, once the main loop has read them (the flag stays set from an earlier start).</summary>
+    Private Shared Function Open_Setpoints(ByVal m As FrmTORLATOS) As frmSetPoints
+        Flag_SP_form_ready = False
+        m.MenuSetpoints.PerformClick()
+        Assert.True(Until(Function() Flag_SP_form_ready))
+        Return SetpointForm
+    End Function
+
     <Fact>
     Public Sub Job1_general_setpoints_are_read_changed_by_M_and_S_saved_and_read_back()
         Dim m As FrmTORLATOS = mJobs.Start_Program(3)
-        m.MenuSetpoints.PerformClick()
-        Assert.True(Until(Function() Flag_SP_form_ready))
-        Dim sp As frmSetPoints = SetpointForm
+        Dim sp As frmSetPoints = Open_Setpoints(m)
         Assert.Equal({"Manual", "Manual", "Manual", "Manual"}, OUTSTR.Skip(1).Select(Function(o) o.CbxOutputMode.Text))
         Assert.Equal("Output 2", OUTSTR(2).GrOutput.Text)
         Assert.False(OUTSTR(2).txtSetpoint.Enabled Or sp.btnSaveToBord.Enabled)
@@ -79,9 +85,7 @@ Public Class TorlatoModeTests
     ''' <summary>The rules of the setpoint panels: M/S switch the mode, a setpoint lies in [-100000, 100000].</summary>
     <Fact>
     Public Sub A_setpoint_out_of_range_is_refused_and_only_M_or_S_switch_the_mode()
-        mJobs.Start_Program(3).MenuSetpoints.PerformClick()
-        Assert.True(Until(Function() Flag_SP_form_ready))
-        Dim sp As frmSetPoints = SetpointForm
+        Dim sp As frmSetPoints = Open_Setpoints(mJobs.Start_Program(3))
         Type(OUTSTR(1).CbxOutputMode, "x"c)
         Assert.Equal("Manual", OUTSTR(1).CbxOutputMode.Text)
         Type(OUTSTR(1).CbxOutputMode, "s"c)
