@@ -64,7 +64,8 @@ Partial Public Class FrmTORLATOS
                 Flag_Create_Output4_Form = False
                 Create_Output4_Form()
             End If
-            If Flag_User_is_Closing_Output4Form Then Close_Output4_Form()
+            ' The flag is up while the Advanced window asks before hiding; its boxes leave Coll only once it is gone.
+            If Flag_User_is_Closing_Output4Form AndAlso frm_Output4.IsDisposed Then Close_Output4_Form()
             If Flag_frm_Output4_BringToFront Then
                 Flag_frm_Output4_BringToFront = False
                 If frm_Output4 IsNot Nothing Then frm_Output4.BringToFront()

@@ -105,4 +105,60 @@ Public Class TorlatoModeTests
         Assert.Equal("Value out of range [0, 4 ]", sp.lblErrMessage.Text)
     End Sub
 
+    ''' <summary>Answers the program's next question (a message box) with the button named, and returns its text.</summary>
+    Private Shared Function Answer(ByVal sButton As String, ByVal ask As Action) As String
+        Dim sAsked As String = ""
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
+                               If box Is Nothing Then Exit Sub
+                               sAsked = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                               box.Controls.OfType(Of Button)().Single(Function(b) b.Text = sButton).PerformClick()
+                           End Sub
+        t.Start()
+        ask()
+        t.Dispose()
+        Return sAsked
+    End Function
+
+    <Fact>
+    Public Sub Job2_Output4_options_are_edited_undone_saved_and_closing_with_changes_asks()
+        Dim m As FrmTORLATOS = mJobs.Start_Program(1)
+        ' The fresh Fill card's setpoints 2 and 3 exceed its maximum load (1000): the user lowers them.
+        m.txtSetpoint2.Text = "500" : m.txtSetpoint3.Text = "800"
+        Assert.True(Until(Function() m.frm_Output4 IsNot Nothing))
+        Dim o As OUTPUT4 = m.frm_Output4
+        Assert.False(o.Visible)
+        Click(m.BtnOutput4)
+        Assert.True(o.Visible)
+        Assert.Equal({"3000", "0", "3000"}, {o.txtOutput4onAfterEndFiLL.Text, o.txtDelay_before_picking_up_the_Result.Text, o.txtOutp4FlashesIfScaleIsEmpty_X_ms.Text})
+        o.txtOutput4onAfterEndFiLL.Text = "1500"
+        o.txtDelay_before_picking_up_the_Result.Text = "700"
+        o.txtOutp4FlashesIfScaleIsEmpty_X_ms.Text = "12000"
+        Assert.Equal("Value out of range [0, 10000 ]", o.lblErrMessage.Text)
+        o.txtOutp4FlashesIfScaleIsEmpty_X_ms.Text = "2000"
+        Assert.Equal(Color.LightGray, o.txtOutput4onAfterEndFiLL.BackColor)
+        Assert.True(m.btnSaveToBoard.Enabled)
+        o.btnUnReDo.PerformClick()
+        Assert.Equal({"3000", "0", "3000", "ReDo"}, {o.txtOutput4onAfterEndFiLL.Text, o.txtDelay_before_picking_up_the_Result.Text, o.txtOutp4FlashesIfScaleIsEmpty_X_ms.Text, o.btnUnReDo.Text})
+        o.btnUnReDo.PerformClick()
+        Assert.Equal({"1500", "700", "2000"}, {o.txtOutput4onAfterEndFiLL.Text, o.txtDelay_before_picking_up_the_Result.Text, o.txtOutp4FlashesIfScaleIsEmpty_X_ms.Text})
+        Assert.Contains("You didn't save the changes", Answer("No", AddressOf o.Close))
+        Assert.True(o.Visible)
+        Assert.Contains(o.txtOutput4onAfterEndFiLL, CType(Field("Coll"), Collection).Cast(Of Object)())   ' still the main window's box
+        Click(m.btnSaveToBoard)
+        Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
+        Assert.Equal({"1500", "700", "2000"}, {Board(1080), Board(309), Board(1116)})
+        Assert.Equal(Color.White, o.txtOutput4onAfterEndFiLL.BackColor)
+        o.txtDelay_before_picking_up_the_Result.Text = "900"
+        Assert.Contains("You didn't save the changes", Answer("Yes", AddressOf o.Close))
+        Assert.False(o.Visible)
+        Assert.Equal("700", o.txtDelay_before_picking_up_the_Result.Text)
+        Assert.Equal("Are you sure you want to close 'Advanced' window?", Answer("Yes", Sub()
+                                                                                           Click(m.BtnOutput4)
+                                                                                           o.Close()
+                                                                                       End Sub))
+        Assert.Equal("700", Board(309))
+    End Sub
+
 End Class
