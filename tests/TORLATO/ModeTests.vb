@@ -161,4 +161,38 @@ Public Class TorlatoModeTests
         Assert.Equal("700", Board(309))
     End Sub
 
+    <Fact>
+    Public Sub Job3_static_mode_parameters_are_range_checked_and_saved()
+        Dim m As FrmTORLATOS = mJobs.Start_Program(3)
+        Click(m.btnShowStaticModeParam)
+        Dim f As FrmStaticMode = Frm_StaticMode
+        Assert.True(f.Visible)
+        Assert.Equal({"1000.0", "5000.0", "1.0"}, {f.txtStability_duration_ms.Text, f.txtStability_timeout_ms.Text, f.txtStability_deviation_limit_perc.Text})
+        f.txtStability_duration_ms.Text = "50"
+        Assert.Equal("Value out of range [100, 2000 ]", f.lblErrMessage.Text)
+        Assert.False(m.btnSaveToBoard.Enabled)
+        f.txtStability_duration_ms.Text = "1500"
+        f.txtStability_timeout_ms.Text = "25000"
+        Assert.Equal("Value out of range [1000, 20000 ]", f.lblErrMessage.Text)
+        f.txtStability_timeout_ms.Text = "1200"
+        f.txtStability_deviation_limit_perc.Text = "51"
+        Assert.Equal("Value out of range [0, 50 ]", f.lblErrMessage.Text)
+        f.txtStability_deviation_limit_perc.Text = "2.5"
+        Assert.Equal(Color.LightGray, f.txtStability_duration_ms.BackColor)
+        Assert.True(Until(Function() f.btnSaveToBoard.Enabled, 2000))
+        ' The timeout must exceed the duration.
+        Click(f.btnSaveToBoard)
+        Assert.False(CBool(Field("Save_Board_Flag")))
+        Assert.StartsWith(f.LbLStability_timeout_ms.Text & " < ", m.lblErrMessage.Text)
+        f.txtStability_timeout_ms.Text = "8000"
+        Click(f.btnSaveToBoard)
+        Assert.True(CBool(Field("Save_Board_Flag")))
+        Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
+        Assert.Equal({"1500", "8000", "2.5"}, {Board(359), Board(360), Board(361)})
+        Assert.Equal({"1500.0", "8000.0"}, {f.txtStability_duration_ms.Text, f.txtStability_timeout_ms.Text})
+        Assert.Equal(Color.White, f.txtStability_duration_ms.BackColor)
+        f.Close()
+        Assert.False(f.Visible Or f.IsDisposed)
+    End Sub
+
 End Class
