@@ -195,4 +195,29 @@ Public Class TorlatoModeTests
         Assert.False(f.Visible Or f.IsDisposed)
     End Sub
 
+    <Fact>
+    Public Sub Job4_the_WIM_simulator_reads_and_saves_the_controller_profile()
+        Dim m As FrmTORLATOS = mJobs.Start_Program(3)
+        Assert.Same(m.ContextMenuGrParam, m.GrParameters.ContextMenu)
+        Assert.Contains(m.ctmShowSimulatorForm, m.ContextMenuGrParam.MenuItems.Cast(Of MenuItem)())
+        m.ctmShowSimulatorForm.PerformClick()
+        Dim sim As frmWimSimulator = m.SimulatorForm
+        Assert.False(m.ctmShowSimulatorForm.Enabled)
+        ' The fresh card has no profile: the read writes the program's defaults.
+        Assert.True(Until(Function() sim.txtTime4_5_ms.Text = "1000.00"))
+        Assert.Equal({"20.00", "1000.00", "50.00"}, {sim.txtSpeed_Sim_km_h.Text, sim.txtWeight2.Text, sim.txtTime1_2_ms.Text})
+        Assert.Equal("1000", Board(1132))
+        sim.txtSpeed_Sim_km_h.Text = "35.5"
+        sim.txtWeight2.Text = "800"
+        sim.txtWeight3.Text = "750"
+        sim.txtTime1_2_ms.Text = "75"
+        Click(sim.btnSaveToBord)
+        Assert.True(Until(Function() Not m.Save_Simulator_Param_Flag And sim.txtWeight2.Text = "800.00"))
+        Assert.Equal({"35.5", "800", "750", "75"}, {Board(1127), Board(1132), Board(1133), Board(1121)})
+        Assert.Equal("35.50", sim.txtSpeed_Sim_km_h.Text)
+        sim.Close()
+        Assert.True(m.ctmShowSimulatorForm.Enabled)
+        Assert.Null(m.SimulatorForm)
+    End Sub
+
 End Class
