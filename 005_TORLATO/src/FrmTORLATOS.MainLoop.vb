@@ -89,6 +89,11 @@ Partial Public Class FrmTORLATOS
                 Get_Right_To_Save()
                 If SetpointForm IsNot Nothing Then SaveToBoard_Setpoint_parameters()
             End If
+            ' A manual output's switch: its letter in lower case turns it on, in upper case off.
+            If UserClickedSetPoint_Flag Then
+                UserClickedSetPoint_Flag = False
+                Do_High_Speed_LCIC_WIM_Command(Chr(If(SPchecked, 96, 64) + SPCurrIndex), sResp)
+            End If
             If Flag_Save_Correction_Factor_table Then
                 Flag_Save_Correction_Factor_table = False
                 Get_Right_To_Save()

@@ -80,6 +80,11 @@ Public Class TorlatoModeTests
         Assert.NotEqual(Color.LightGray, OUTSTR(2).CbxOutputMode.BackColor)
         Assert.True(sp.ChkEnableGenSPinMode.Checked)
         Assert.False(sp.btnSaveToBord.Enabled)
+        ' Output 3 is manual: its switch turns it on and off (status "O": output 4 first).
+        Click(OUTSTR(3).LanroBexOutput)
+        Assert.True(Until(Function() TORLATO.GlobalConsts.Read_I_O_Status("O") = "0100"))
+        Click(OUTSTR(3).LanroBexOutput)
+        Assert.True(Until(Function() TORLATO.GlobalConsts.Read_I_O_Status("O") = "0000"))
     End Sub
 
     ''' <summary>The rules of the setpoint panels: M/S switch the mode, a setpoint lies in [-100000, 100000].</summary>
