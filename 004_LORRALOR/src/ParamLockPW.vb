@@ -11,7 +11,8 @@ Public Module ParamLockPW
     Public FLag_TMP_Save_Board As Boolean
     Public FLag_Version_Before_Param_Locked As Boolean
     Public Flag_Msg_NO As Boolean
-    Public Flag_Read_Board_With_Disabled As Boolean
+    ''' <summary>True but while a reread is to leave the fields disabled (as 002 does on a cancelled password).</summary>
+    Public Flag_Read_Board_With_Disabled As Boolean = True
     ''' <summary>1 not locked, 2 unlocked by password (countdown runs), 3 locked.</summary>
     Public iPARAM_LOCK_Status As Integer
     Public iStartTimeCurrentPassword As Integer

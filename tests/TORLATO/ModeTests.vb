@@ -63,6 +63,7 @@ Public Class TorlatoModeTests
         Assert.Equal({"Manual", "Manual", "Manual", "Manual"}, OUTSTR.Skip(1).Select(Function(o) o.CbxOutputMode.Text))
         Assert.Equal("Output 2", OUTSTR(2).GrOutput.Text)
         Assert.False(OUTSTR(2).txtSetpoint.Enabled Or sp.btnSaveToBord.Enabled)
+        Assert.True(OUTSTR(2).CbxOutputMode.Enabled And sp.txtWiM_modeIndication.Enabled)
         Type(OUTSTR(2).CbxOutputMode, "S"c)
         Assert.Equal("Setpoint", OUTSTR(2).CbxOutputMode.Text)
         Assert.Equal(Color.LightGray, OUTSTR(2).CbxOutputMode.BackColor)
@@ -173,8 +174,10 @@ Public Class TorlatoModeTests
         Dim f As FrmStaticMode = Frm_StaticMode
         Assert.True(f.Visible)
         Assert.Equal({"1000.0", "5000.0", "1.0"}, {f.txtStability_duration_ms.Text, f.txtStability_timeout_ms.Text, f.txtStability_deviation_limit_perc.Text})
+        Assert.True(f.txtStability_timeout_ms.Enabled)
         f.txtStability_duration_ms.Text = "50"
         Assert.Equal("Value out of range [100, 2000 ]", f.lblErrMessage.Text)
+        Assert.True(f.txtStability_duration_ms.Enabled)
         Assert.False(m.btnSaveToBoard.Enabled)
         f.txtStability_duration_ms.Text = "1500"
         f.txtStability_timeout_ms.Text = "25000"
@@ -220,6 +223,7 @@ Public Class TorlatoModeTests
         Assert.True(Until(Function() Not m.Save_Simulator_Param_Flag And sim.txtWeight2.Text = "800.00"))
         Assert.Equal({"35.5", "800", "750", "75"}, {Board(1127), Board(1132), Board(1133), Board(1121)})
         Assert.Equal("35.50", sim.txtSpeed_Sim_km_h.Text)
+        Assert.True(sim.txtSpeed_Sim_km_h.Enabled And sim.txtWeight2.Enabled)   ' the read leaves them editable
         sim.Close()
         Assert.True(m.ctmShowSimulatorForm.Enabled)
         Assert.Null(m.SimulatorForm)
