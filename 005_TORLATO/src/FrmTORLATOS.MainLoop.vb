@@ -64,7 +64,8 @@ Partial Public Class FrmTORLATOS
                 Flag_Create_Output4_Form = False
                 Create_Output4_Form()
             End If
-            If Flag_User_is_Closing_Output4Form Then Close_Output4_Form()
+            ' The flag is up while the Advanced window asks before hiding; its boxes leave Coll only once it is gone.
+            If Flag_User_is_Closing_Output4Form AndAlso frm_Output4.IsDisposed Then Close_Output4_Form()
             If Flag_frm_Output4_BringToFront Then
                 Flag_frm_Output4_BringToFront = False
                 If frm_Output4 IsNot Nothing Then frm_Output4.BringToFront()
@@ -77,6 +78,21 @@ Partial Public Class FrmTORLATOS
                 Save_Simulator_Param_Flag = False
                 Get_Right_To_Save()
                 SimulatorForm.SaveToBoard_Simulator_Param()
+            End If
+            ' General setpoints: read when their window opens, saved on its button.
+            If ReadFromBoard_SetPoints_Flag Then
+                ReadFromBoard_SetPoints_Flag = False
+                If SetpointForm IsNot Nothing Then Read_Setpoint_parameters()
+            End If
+            If SaveToBoard_SetPoints_Flag Then
+                SaveToBoard_SetPoints_Flag = False
+                Get_Right_To_Save()
+                If SetpointForm IsNot Nothing Then SaveToBoard_Setpoint_parameters()
+            End If
+            ' A manual output's switch: its letter in lower case turns it on, in upper case off.
+            If UserClickedSetPoint_Flag Then
+                UserClickedSetPoint_Flag = False
+                Do_High_Speed_LCIC_WIM_Command(Chr(If(SPchecked, 96, 64) + SPCurrIndex), sResp)
             End If
             If Flag_Save_Correction_Factor_table Then
                 Flag_Save_Correction_Factor_table = False
