@@ -462,7 +462,15 @@ Loop_All_PORTS:
         LbLTimeoutMessage.Top = lblErrMessage.Top - lblErrMessage.Height
         LbLTimeoutMessage.Left = lblErrMessage.Left
 
-        ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = True
+        ' The board's lock word ("P" on the open port) decides: another word asks for the password.
+        ' Boards older than the lock are open; a password still counting down is kept over a
+        ' channel change.
+        If ParamLockPW.FLag_Version_Before_Param_Locked Then
+            ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = True
+        ElseIf ParamLockPW.iPARAM_LOCK_Status <> 2 Then
+            OpenPort(m_LCICPort, iBaudRateCur)
+            Get_ParamLock_Status()
+        End If
         Do_txt_enabled(ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW)
 
         Flag_Open_ButtonWCF = True

@@ -110,6 +110,7 @@ Partial Public Class FrmTORLATOS
                 btnSortRange.Enabled = True
                 btnSuspendResume.Enabled = True
             End If
+            Do_Sensors_And_Password_Flags()
             Operation_completed_successfully()
             TemporaryErrMsg(ErrMessageDuration_ms)
 
@@ -145,6 +146,31 @@ Partial Public Class FrmTORLATOS
         Catch ex As Exception
             Print_Log_A2D_Wgt("Do_A1mainLoop: " & ex.Message)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The sensors window's read (on opening) and save; the end of the password's countdown locks
+    ''' the parameters again (Ctrl+P asks for the password anew).
+    ''' </summary>
+    Private Sub Do_Sensors_And_Password_Flags()
+        If Flag_Read_Sensors_parameters Then
+            Flag_Read_Sensors_parameters = False
+            Frm_Sensors.Read_Sensors_parameters()
+        End If
+        If Flag_Save_To_Board_Sensors_parameters Then
+            Flag_Save_To_Board_Sensors_parameters = False
+            Get_Right_To_Save()
+            Frm_Sensors.SaveToBoard_Sensors_parameters()
+        End If
+        If ParamLockPW.Flag_Msg_NO Then
+            ParamLockPW.Flag_Msg_NO = False
+            TimerPasswordTimeout.Enabled = False
+            LbLTimeoutMessage.Text = ""
+            ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
+            ParamLockPW.iStartTimeCurrentPassword = 0
+            ParamLockPW.iPARAM_LOCK_Status = 3
+            Lock_OR_Unlock_parameters(False)
+        End If
     End Sub
 
 End Class
