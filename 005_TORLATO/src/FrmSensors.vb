@@ -9,11 +9,13 @@ Public Class FrmSensors
     Friend lblErrMessage As New Label With {.Left = 8, .Top = 150, .Width = 300}
     Friend WithEvents RBNormalyClose As New RadioButton With {.Text = "Normally close", .Left = 8, .Top = 8, .Width = 140}
     Friend RBNormalyOpen As New RadioButton With {.Text = "Normally open", .Left = 160, .Top = 8, .Width = 140}
-    Friend WithEvents txtSensorSensitivity As New TextBox With {.Left = 8, .Top = 40, .Tag = "White"}
+    Private lblSensitivity As New Label With {.Text = "Sensitivity", .Left = 8, .Top = 34, .Width = 140, .Height = 16}
+    Private lblPolarity As New Label With {.Text = "Polarity index", .Left = 160, .Top = 34, .Width = 140, .Height = 16}
+    Friend WithEvents txtSensorSensitivity As New TextBox With {.Left = 8, .Top = 52, .Tag = "White"}
     Friend WithEvents txtSensorsIN_USE As New TextBox With {.Left = 8, .Top = 70, .Tag = "White", .Visible = False}
-    Friend WithEvents TxtSensorPolarityIndex As New TextBox With {.Left = 160, .Top = 40, .Tag = "White"}
-    Friend WithEvents chkSensorsIN_USE As New CheckBox With {.Text = "Sensors in use", .Left = 8, .Top = 70, .Width = 140}
-    Friend WithEvents btnSaveToBoard As New NineRays.Win.Widgets.MultimediaButton With {.Text = "Save to Controller", .Left = 8, .Top = 110, .Width = 140}
+    Friend WithEvents TxtSensorPolarityIndex As New TextBox With {.Left = 160, .Top = 52, .Tag = "White"}
+    Friend WithEvents chkSensorsIN_USE As New CheckBox With {.Text = "Sensors in use", .Left = 8, .Top = 80, .Width = 140}
+    Friend WithEvents btnSaveToBoard As New NineRays.Win.Widgets.MultimediaButton With {.Text = "Save to Controller", .Left = 8, .Top = 110, .Width = 140, .Height = 26}
     Friend CollSensor As New Collection
 
     ' The registers are not in the code: chosen as in use 0/1, normally close 1 / open 0,
@@ -23,7 +25,7 @@ Public Class FrmSensors
 
     Public Sub New()
         Text = "Sensors"
-        Controls.AddRange(New Control() {lblErrMessage, RBNormalyClose, RBNormalyOpen, txtSensorSensitivity, txtSensorsIN_USE, TxtSensorPolarityIndex, chkSensorsIN_USE, btnSaveToBoard})
+        Controls.AddRange(New Control() {lblSensitivity, lblPolarity, lblErrMessage, RBNormalyClose, RBNormalyOpen, txtSensorSensitivity, txtSensorsIN_USE, TxtSensorPolarityIndex, chkSensorsIN_USE, btnSaveToBoard})
         For Each c As Control In New Control() {txtSensorSensitivity, txtSensorsIN_USE, TxtSensorPolarityIndex, RBNormalyClose}
             CollSensor.Add(c)
         Next

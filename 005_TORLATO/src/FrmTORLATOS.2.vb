@@ -111,7 +111,6 @@ Partial Public Class FrmTORLATOS
         PARAM_PortNumber = 1
         PARAM_Baudrate = 115200
         iPortGroupe = New Integer(255) {}
-        iPortListTemp = New Integer(255) {}
         PARAM_FirstActiveRS485address = 1
         iStabilizationTimeMin = 1
         iStabilizationTimeMax = 100000
