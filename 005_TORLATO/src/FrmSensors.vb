@@ -19,8 +19,9 @@ Public Class FrmSensors
     Friend CollSensor As New Collection
 
     ' The registers are not in the code: chosen as in use 0/1, normally close 1 / open 0,
-    ' sensitivity 0..100, polarity index 0..1 (the controller stand-in keeps any register).
-    Private ReadOnly iReg() As Integer = {1141, 1142, 1143, 1144}
+    ' sensitivity 0..100, polarity index 0..1, in registers that no other part uses
+    ' (1141-1144 hold channel 1's non-linear table; the controller stand-in keeps any register).
+    Private ReadOnly iReg() As Integer = {860, 861, 862, 863}
     Private fOld(3) As Single
 
     Public Sub New()

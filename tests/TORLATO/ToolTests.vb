@@ -50,6 +50,7 @@ Public Class TorlatoToolTests
         PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
         File.WriteAllText("..\UseSerialPortOnly.txt", "UseSerialPortOnly")
         L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.iFirstRS485Address = 999 : L.Caption_defined_Flag = False
+        LORRALOR.ParamLockPW.iPARAM_LOCK_Status = 0 : LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
         Dim app As Object = Activator.CreateInstance(GetType(FrmTORLATOS).Assembly.GetType("TORLATO.My.MyApplication"), True)
         app.GetType().GetMethod("OnCreateMainForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(app, Nothing)
         mUser = New Timer With {.Interval = 100}
@@ -143,7 +144,7 @@ Public Class TorlatoToolTests
         Assert.True(s.btnSaveToBoard.Enabled)
         Click(s.btnSaveToBoard)
         Assert.True(Until(Function() s.txtSensorSensitivity.BackColor = Color.White, 20000))
-        Assert.Equal({"1", "1", "12.5", "1"}, {Board(1141), Board(1142), Board(1143), Board(1144)})
+        Assert.Equal({"1", "1", "12.5", "1"}, {Board(860), Board(861), Board(862), Board(863)})
         Assert.True(s.chkSensorsIN_USE.Checked And s.RBNormalyClose.Checked)
     End Sub
 
