@@ -84,6 +84,8 @@ Public Class TorlatoJobTests
             If f IsNot Nothing Then f.Dispose()
         Next
         L.iBaudRateCur = 115200
+        ' Disposed, not closed: the windows' own FormClosed would have let go of them.
+        SetpointForm = Nothing : frm_CorrFactorTable = Nothing : SPActive_Flag = False
     End Sub
 
     ''' <summary>Lets the program run (its timers tick) until cond holds or ms pass.</summary>
