@@ -87,7 +87,7 @@ Public Class TorlatoJobTests
     End Sub
 
     ''' <summary>Lets the program run (its timers tick) until cond holds or ms pass.</summary>
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
+    Friend Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
         Dim limit As Date = Now.AddMilliseconds(ms)
         While Not cond() AndAlso Now < limit
             L.Delay(50)
@@ -95,28 +95,44 @@ Public Class TorlatoJobTests
         Return cond()
     End Function
 
-    Private Shared Function Field(ByVal sName As String) As Object
+    Friend Shared Function Field(ByVal sName As String) As Object
         Return GetType(FrmTORLATOS).GetField(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Master_M_Form)
     End Function
 
-    Private Shared Sub SetField(ByVal sName As String, ByVal value As Object)
+    Friend Shared Sub SetField(ByVal sName As String, ByVal value As Object)
         GetType(FrmTORLATOS).GetField(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).SetValue(Master_M_Form, value)
     End Sub
 
-    Private Shared Function Invoke(ByVal sName As String, ParamArray args() As Object) As Object
+    Friend Shared Function Invoke(ByVal sName As String, ParamArray args() As Object) As Object
         Return GetType(FrmTORLATOS).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(Master_M_Form, args)
     End Function
 
-    Private Shared Sub Click(ByVal c As Control)
+    Friend Shared Sub Click(ByVal c As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
-    Private Shared Sub Key(ByVal k As Keys)
+    Friend Shared Sub Key(ByVal k As Keys)
         Invoke("OnKeyDown", New KeyEventArgs(k))
     End Sub
 
+    ''' <summary>Answers the program's next question (a message box) with the button named, and returns its text.</summary>
+    Friend Shared Function Answer(ByVal sButton As String, ByVal ask As Action) As String
+        Dim sAsked As String = ""
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
+                               If box Is Nothing Then Exit Sub
+                               sAsked = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                               box.Controls.OfType(Of Button)().Single(Function(b) b.Text = sButton).PerformClick()
+                           End Sub
+        t.Start()
+        ask()
+        t.Dispose()
+        Return sAsked
+    End Function
+
     ''' <summary>One value of the controller, read as the program reads it.</summary>
-    Private Shared Function Board(ByVal iReg As Integer) As String
+    Friend Shared Function Board(ByVal iReg As Integer) As String
         Dim s As String = ""
         Master_M_Form.Read_LCIC_WIM("R" & iReg & vbCr, Master_M_Form.LBLWork, "0.###", s, "-1")
         Return Master_M_Form.LBLWork.Text
@@ -374,19 +390,10 @@ Public Class TorlatoJobTests
         If String.IsNullOrEmpty(how) Then Exit Sub
         Dim m As FrmTORLATOS = Start_Program(3)
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() mLink.Dispose()   ' else its socat keeps the output open
-        Dim answer As String = "No"
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
-                               If box Is Nothing Then Exit Sub
-                               Console.WriteLine("asked: " & CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
-                               box.Controls.OfType(Of Button)().Single(Function(b) b.Text = answer).PerformClick()
-                           End Sub
-        t.Start()
-        If how = "menu" Then m.MenuExit.PerformClick() Else Key(Keys.Escape)
+        Dim ask As Action = Sub() If how = "menu" Then m.MenuExit.PerformClick() Else Key(Keys.Escape)
+        Console.WriteLine("asked: " & Answer("No", ask))
         If m.Visible And Not m.IsDisposed Then Console.WriteLine("kept after No")
-        answer = "Yes"
-        If how = "menu" Then m.MenuExit.PerformClick() Else Key(Keys.Escape)
+        Answer("Yes", ask)
     End Sub
 
 End Class

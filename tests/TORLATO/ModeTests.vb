@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports Xunit
 Imports TORLATO
 Imports L = LORRALOR.GlobalConsts
+Imports Tests.TorlatoJobTests
 
 ''' <summary>
 ''' Issue 10's jobs 1-4: the setpoint, Output4, static-mode and simulator windows of the settings
@@ -18,35 +19,11 @@ Public Class TorlatoModeTests
         mJobs.Dispose()
     End Sub
 
-    ''' <summary>Lets the program run (its timers tick) until cond holds or ms pass.</summary>
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
-        Dim limit As Date = Now.AddMilliseconds(ms)
-        While Not cond() AndAlso Now < limit
-            L.Delay(50)
-        End While
-        Return cond()
-    End Function
-
-    Private Shared Function Field(ByVal sName As String) As Object
-        Return GetType(FrmTORLATOS).GetField(sName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Master_M_Form)
-    End Function
-
-    Private Shared Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     ''' <summary>A key typed into a box: its KeyPress, then the text the box then holds.</summary>
     Private Shared Sub Type(ByVal c As Control, ByVal ch As Char)
         GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New KeyPressEventArgs(ch)})
         c.Text = ch
     End Sub
-
-    ''' <summary>One value of the controller, read as the program reads it.</summary>
-    Private Shared Function Board(ByVal iReg As Integer) As String
-        Dim s As String = ""
-        Master_M_Form.Read_LCIC_WIM("R" & iReg & vbCr, Master_M_Form.LBLWork, "0.###", s, "-1")
-        Return Master_M_Form.LBLWork.Text
-    End Function
 
     ''' <summary>The menu's General Setpoints, once the main loop has read them (the flag stays set from an earlier start).</summary>
     Private Shared Function Open_Setpoints(ByVal m As FrmTORLATOS) As frmSetPoints
@@ -110,22 +87,6 @@ Public Class TorlatoModeTests
         sp.txtWiM_modeIndication.Text = "5"
         Assert.Equal("Value out of range [0, 4 ]", sp.lblErrMessage.Text)
     End Sub
-
-    ''' <summary>Answers the program's next question (a message box) with the button named, and returns its text.</summary>
-    Private Shared Function Answer(ByVal sButton As String, ByVal ask As Action) As String
-        Dim sAsked As String = ""
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
-                               If box Is Nothing Then Exit Sub
-                               sAsked = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-                               box.Controls.OfType(Of Button)().Single(Function(b) b.Text = sButton).PerformClick()
-                           End Sub
-        t.Start()
-        ask()
-        t.Dispose()
-        Return sAsked
-    End Function
 
     <Fact>
     Public Sub Job2_Output4_options_are_edited_undone_saved_and_closing_with_changes_asks()

@@ -4,6 +4,7 @@ Imports System.Reflection
 Imports Xunit
 Imports TORLATO
 Imports L = LORRALOR.GlobalConsts
+Imports Tests.TorlatoJobTests
 
 ''' <summary>
 ''' Issue 10's tool windows (correction table, sensors, filling library, password, sort groups),
@@ -72,26 +73,8 @@ Public Class TorlatoToolTests
                                End Sub
         mUser.Start()
         Master_M_Form.Show()
-        Assert.True(Until(Function() CInt(GetType(FrmTORLATOS).GetField("iMainLoopCounter", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Master_M_Form)) > 0, 60000))
+        Assert.True(Until(Function() CInt(Field("iMainLoopCounter")) > 0, 60000))
         Return Master_M_Form
-    End Function
-
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 10000) As Boolean
-        Dim limit As Date = Now.AddMilliseconds(ms)
-        While Not cond() AndAlso Now < limit
-            L.Delay(50)
-        End While
-        Return cond()
-    End Function
-
-    Private Shared Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
-    Private Shared Function Board(ByVal iReg As Integer) As String
-        Dim s As String = ""
-        Master_M_Form.Read_LCIC_WIM("R" & iReg & vbCr, Master_M_Form.LBLWork, "0.###", s, "-1")
-        Return Master_M_Form.LBLWork.Text
     End Function
 
     <Fact>
@@ -174,7 +157,7 @@ Public Class TorlatoToolTests
         m.txtSetpoint1.Text = "750" : m.txtSetpoint2.Text = "800" : m.txtSetpoint3.Text = "900"
         Dim bAuto As Boolean = m.ChkAutoCorrection.Checked
         Click(m.btnSaveToBoard)
-        Assert.True(Until(Function() m.btnLibrary.Enabled And Not CBool(GetType(FrmTORLATOS).GetField("Save_Board_Flag", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m)), 60000))
+        Assert.True(Until(Function() m.btnLibrary.Enabled And Not CBool(Field("Save_Board_Flag")), 60000))
         Dim sFile As String = L.Full_Library_Dir_name & "\Recipe.Lbr"
         Dim lines() As String = File.ReadAllLines(sFile)
         Assert.Equal({"Fill_Name, Recipe", "FillingBy, 1", "SetPoint_index, 1", "SetPoint1, 750"}, lines.Take(4))
@@ -209,7 +192,7 @@ Public Class TorlatoToolTests
         Assert.Equal(3, LORRALOR.ParamLockPW.iPARAM_LOCK_Status)
         Assert.False(LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW)
         LORRALOR.ParamLockPW.iCurrentPasswordTimeout = 180000
-        GetType(FrmTORLATOS).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m, {New KeyEventArgs(Keys.Control Or Keys.P)})
+        Key(Keys.Control Or Keys.P)
         Assert.True(Until(Function() m.txtThreshold.Enabled))
         Assert.Equal(2, LORRALOR.ParamLockPW.iPARAM_LOCK_Status)
     End Sub
@@ -233,7 +216,7 @@ Public Class TorlatoToolTests
         Assert.True(File.Exists("RunSortRangesForm.txt"))
         Assert.Contains("File: " & CurDir() & "\LCIC-4CH-SORT-RANGES.exe  not found", mAsked)
         ' The main loop takes the port back (the message box's wait let it see the program is not running).
-        Assert.True(Until(Function() Not CBool(GetType(FrmTORLATOS).GetField("RunSortRangesForm_Flag", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m)) And m.btnSortRange.Enabled))
+        Assert.True(Until(Function() Not CBool(Field("RunSortRangesForm_Flag")) And m.btnSortRange.Enabled))
         Assert.Equal("5", Board(1149))
     End Sub
 

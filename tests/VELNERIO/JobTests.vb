@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports Xunit
 Imports VELNERIO
 Imports V = VELNERIO.GlobalConsts
@@ -15,129 +14,11 @@ Imports L = LORRALOR.GlobalConsts
 ''' </summary>
 <Collection("PortDialog")>
 Public Class VelnerioJobTests
-    Implements IDisposable
-
-    Private Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
-    Private ReadOnly mOldDir As String = Environment.CurrentDirectory
-    Private ReadOnly mRun As String = Path.Combine(Path.GetTempPath(), "velnerio" & Guid.NewGuid().ToString("N"), "bin")
-    Private ReadOnly mWatchdog As New Threading.Timer(Sub(o) Environment.Exit(3), Nothing, 170000, Threading.Timeout.Infinite)
-    Private mLink As ControllerLink
-    Private mUser As Timer
-    Private m As frm_LCIC_4CH_CALIB
-    ''' <summary>Answers for the next message boxes, in turn, and the texts of the boxes answered.</summary>
-    Private ReadOnly mAnswers As New Queue(Of String)
-    Private ReadOnly mBoxes As New List(Of String)
-    ''' <summary>The channel dialog as the user saw it: per channel enabled, date and time.</summary>
-    Private ReadOnly mChannels As New List(Of String)
-    Private mUserChannel As Integer
-
-    Public Sub New()
-        ' Windows that other programs' tests left open would reach this program's Master_M_Form.
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If f.GetType().Assembly IsNot GetType(frm_LCIC_4CH_CALIB).Assembly Then f.Dispose()
-        Next
-        Directory.CreateDirectory(mRun)
-        Environment.CurrentDirectory = mRun
-        L.Appldir = mRun
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mWatchdog.Dispose()
-        If mUser IsNot Nothing Then mUser.Dispose()
-        L.MasterForm_Flag = True
-        If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
-        If m IsNot Nothing Then
-            m.TimerMainLoop.Enabled = False
-            CType(Field("frm_NonLinearScaleAdjustment"), Form)?.Dispose()
-            V.Lib_Calib_Form?.Dispose() : V.Lib_Calib_Form = Nothing
-            ' The channel dialog stays: closing it ends the program.
-            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If Not TypeOf f Is FrmSelectChannel Then f.Dispose()
-            Next
-            m.Dispose()
-        End If
-        If mLink IsNot Nothing Then mLink.Dispose()
-        Environment.CurrentDirectory = mOldDir
-        Directory.Delete(Path.GetDirectoryName(mRun), True)
-    End Sub
-
-    ''' <summary>Starts the wizard on a card with the given stand-in options; the user picks chan.</summary>
-    Private Function Start_Program(ByVal chan As Integer, ByVal ParamArray options() As String) As frm_LCIC_4CH_CALIB
-        mLink = New ControllerLink(3, options)
-        mLink.SetLoad(100000, 100000, 100000, 100000)
-        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
-        L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
-        L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
-        LORRALOR.ParamLockPW.iPARAM_LOCK_Status = 0 : LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
-        Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
-        app.GetType().GetMethod("OnCreateMainForm", F).Invoke(app, Nothing)
-        m = V.Master_M_Form
-        User(chan)
-        m.Show()
-        Assert.True(Until(Function() m.CurStep = 1 AndAlso m.Visible AndAlso m.TimerMainLoop.Enabled, 60000))
-        Return m
-    End Function
-
-    ''' <summary>
-    ''' The user: clicks the splash once it waits, the channel's button once the dialog is up, the
-    ''' warning's OK, and answers message boxes from mAnswers.
-    ''' </summary>
-    Private Sub User(ByVal chan As Integer)
-        mUserChannel = chan
-        mUser = New Timer With {.Interval = 100}
-        AddHandler mUser.Tick,
-            Sub()
-                If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
-                Dim dlg As FrmSelectChannel = Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)
-                If dlg IsNot Nothing AndAlso dlg.btnChannels(mUserChannel) IsNot Nothing Then
-                    For k As Integer = 1 To 4
-                        mChannels.Add(dlg.GrChannels(k).Enabled & " " & dlg.LbLDate(k).Text & " " & dlg.LbLTime(k).Text)
-                    Next
-                    dlg.btnChannels(mUserChannel).PerformClick()
-                End If
-                If V.zast2.btnOk.Visible AndAlso Not L.Zast_Close_Flag Then V.zast2.btnOk.PerformClick()
-                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
-                If box IsNot Nothing AndAlso box.Visible Then
-                    ' A box no answer waits for gets its last button (OK, No or Cancel): the test fails, not hangs.
-                    mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
-                    Dim sButton As String = If(mAnswers.Count > 0, mAnswers.Dequeue(), "")
-                    box.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Last(Function(b) sButton = "" Or b.Text.Replace("&", "") = sButton).PerformClick()
-                End If
-            End Sub
-        mUser.Start()
-    End Sub
-
-    ''' <summary>Lets the program run (its timers tick) until cond holds or ms pass.</summary>
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
-        Dim limit As Date = Now.AddMilliseconds(ms)
-        While Not cond() AndAlso Now < limit
-            L.Delay(20)
-        End While
-        Return cond()
-    End Function
-
-    Private Function Field(ByVal sName As String) As Object
-        Return GetType(frm_LCIC_4CH_CALIB).GetField(sName, F).GetValue(m)
-    End Function
-
-    Private Sub Key(ByVal k As Keys)
-        GetType(frm_LCIC_4CH_CALIB).GetMethod("OnKeyDown", F).Invoke(m, {New KeyEventArgs(k)})
-    End Sub
-
-    ''' <summary>One register of the controller, read as the program reads it.</summary>
-    Private Function Board(ByVal iReg As Integer) As String
-        Dim s As String = ""
-        m.Read_LCIC_WIM("R" & iReg & vbCr, m.LBLWork, "0.######", s, "-1")
-        Return m.LBLWork.Text
-    End Function
-
-    Private Function Weight() As String
-        Return m.DLED_Weight.Text.Trim()
-    End Function
+    Inherits WizardRun
 
     <Fact>
     Public Sub Job1_start_welcome_port_channels_warning_and_step_1()
-        Start_Program(1, "--type", "3", "--version", "3.450")
+        Start_Program("--type", "3", "--version", "3.450")
         ' A V3.4 board has channels 1 and 2 only.
         Assert.Equal({"True 15-Mar-2024 Time: 10:30", "True 15-Mar-2024 Time: 10:30", "False --- ---", "False --- ---"}, mChannels.Take(4).ToArray())
         Assert.Contains("Controller-Version LCIC-4CH-V3.450", m.Text)
@@ -164,7 +45,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job2_step_2_edits_each_parameter_as_the_code_checks_it()
-        Start_Program(1)
+        Start_Program()
         m.btnNext.PerformClick()
         Assert.Equal({"2", "Step 2 of 5: Parameters"}, {CStr(m.CurStep), m.GrSteps.Text})
         m.txtCalib_Name.Text = "Tank:3?"
@@ -202,7 +83,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job3_step_3_takes_a_new_zero_from_the_load_or_keeps_the_old_one()
-        Start_Program(1)
+        Start_Program()
         To_Step_3()
         Assert.False(m.btnNext.Enabled)
         m.btnSkip.PerformClick()
@@ -220,7 +101,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job4_step_4_captures_a_known_weight_and_the_gain_follows_or_keeps_the_old_one()
-        Start_Program(1)
+        Start_Program()
         To_Step_3()
         m.btnSkip.PerformClick()
         Assert.False(m.btnReady.Enabled)
@@ -245,7 +126,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job5_step_5_saves_zero_gain_and_parameters_to_the_board_and_the_library()
-        Start_Program(1)
+        Start_Program()
         m.btnNext.PerformClick()
         m.txtCalib_Name.Text = "Tank3"
         m.btnNext.PerformClick()
@@ -267,9 +148,9 @@ Public Class VelnerioJobTests
         m.TimerMainLoop.Enabled = False
         Assert.Equal({Messages.cAreUsureUwant2Calibrate, Messages.sSuccessInCalibration & vbCrLf & Messages.sDoYouWantToExit}, mBoxes.ToArray())
         ' The name is stored 3 characters a word: "Tan" = &amp;H54616E, "k3" = &amp;H6B33.
-        Assert.Equal({"100500", "0.008", "2", "5529966", "27443"}, {Board(1006), Board(1007), Board(1009), Board(1024), Board(1025)})
+        Assert.Equal({"100500", "0.008", "2", "5529966", "27443"}, Board(1006, 1007, 1009, 1024, 1025))
         Assert.DoesNotContain("ex=", File.ReadAllText("LogFile.txt"))
-        Assert.Equal(Now.Month * 10000 + Now.Day * 100 + Now.Year Mod 100, CInt(Board(1008)))
+        Assert.Equal(Now.Month * 10000 + Now.Day * 100 + Now.Year Mod 100, CInt(Board(1008)(0)))
         Dim sLibrary As String = L.Full_Library_Dir_name & "\Tank3.Lbr"
         Assert.Equal({"Calib_Name, Tank3", "Calib_LoadCellmV_V, 2", "Full Load Cell(s) Capacity, 2000", "Maximum Applied Capacity, 1000",
                       "Resolution, 12", "ZeroA2D, 100500", "Gain, 0.0080000000", "Unit, 1"}, File.ReadAllLines(sLibrary).Take(8).ToArray())
@@ -277,7 +158,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job6_back_and_next_between_steps_and_exit_with_confirmation()
-        Start_Program(1)
+        Start_Program()
         m.btnNext.PerformClick()
         m.btnBack.PerformClick()
         Assert.Equal({"1", "Step 1 of 5: Current board calibration"}, {CStr(m.CurStep), m.GrSteps.Text})
@@ -301,7 +182,7 @@ Public Class VelnerioJobTests
 
     <Fact>
     Public Sub Job7_Ctrl_2_switches_to_channel_2_and_Ctrl_E_offers_the_channels_again()
-        Start_Program(1)
+        Start_Program()
         mLink.SetLoad(100000, 107000, 103000)
         Key(Keys.Control Or Keys.D2)
         Assert.True(Until(Function() V.giCurChan = 2 AndAlso m.CurStep = 1 AndAlso m.TimerMainLoop.Enabled, 60000))
@@ -317,23 +198,6 @@ Public Class VelnerioJobTests
         Assert.Equal(8, mChannels.Count)
         Assert.True(Until(Function() Weight() = "30"))
         Assert.Equal("Current channel is 2. Click 'Ok' to select another channel.", mBoxes(0))
-    End Sub
-
-    ''' <summary>A wizard window that has not started (no board); the user timer answers its message boxes.</summary>
-    Private Sub Bare()
-        m = New frm_LCIC_4CH_CALIB
-        V.zast2 = New frmWelcome
-        V.Init_Resolution()
-        LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = True
-        User(1)
-    End Sub
-
-    Private Function Invoke(ByVal sName As String, ByVal ParamArray args() As Object) As Object
-        Return GetType(frm_LCIC_4CH_CALIB).GetMethod(sName, F).Invoke(m, args)
-    End Function
-
-    Private Sub SetField(ByVal sName As String, ByVal value As Object)
-        GetType(frm_LCIC_4CH_CALIB).GetField(sName, F).SetValue(m, value)
     End Sub
 
     <Fact>

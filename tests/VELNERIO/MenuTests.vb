@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports Xunit
 Imports VELNERIO
 Imports P = LORRALOR.ParamLockPW
@@ -17,111 +16,15 @@ Imports L = LORRALOR.GlobalConsts
 ''' </summary>
 <Collection("PortDialog")>
 Public Class VelnerioMenuTests
-    Implements IDisposable
+    Inherits WizardRun
 
-    Private Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
-    Private ReadOnly mOldDir As String = Environment.CurrentDirectory
-    Private ReadOnly mRun As String = Path.Combine(Path.GetTempPath(), "velmenu" & Guid.NewGuid().ToString("N"), "bin")
-    Private ReadOnly mWatchdog As New Threading.Timer(Sub(o) Environment.Exit(3), Nothing, 170000, Threading.Timeout.Infinite)
     Private ReadOnly mLang() As String = {CM.sLangDir, CM.sFull_Path_Lang_txt}
-    Private mLink As ControllerLink
-    Private mUser As Timer
-    Private m As frm_LCIC_4CH_CALIB
-    Private ReadOnly mBoxes As New List(Of String)
-    Private ReadOnly mWords As New Queue(Of String)
-    ''' <summary>Each word typed into the password window and whether OK was then enabled.</summary>
-    Private ReadOnly mTyped As New List(Of String)
 
-    Public Sub New()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If f.GetType().Assembly IsNot GetType(frm_LCIC_4CH_CALIB).Assembly Then f.Dispose()
-        Next
-        Directory.CreateDirectory(mRun)
-        Environment.CurrentDirectory = mRun
-        L.Appldir = mRun
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mWatchdog.Dispose()
-        If mUser IsNot Nothing Then mUser.Dispose()
-        L.MasterForm_Flag = True
-        If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
+    Protected Overrides Sub Clean_Up()
         P.iStartTimeCurrentPassword = 0 : P.iPARAM_LOCK_Status = 0 : P.Flag_PARAM_LOCK_CORRECT_PW = False : P.sCurrentBoardPassWord = ""
         CM.LangDirs = {} : CM.sLangDir = mLang(0) : CM.sFull_Path_Lang_txt = mLang(1) : CM.sStart_Lang = "ENGLISH"
         If L.F_SEL_RS485Address IsNot Nothing Then L.F_SEL_RS485Address.Dispose() : L.F_SEL_RS485Address = Nothing
-        If m IsNot Nothing Then
-            m.TimerMainLoop.Enabled = False
-            m.TimerPasswordTimeout.Enabled = False
-            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If Not TypeOf f Is FrmSelectChannel Then f.Dispose()
-            Next
-            m.Dispose()
-        End If
-        If mLink IsNot Nothing Then mLink.Dispose()
-        Environment.CurrentDirectory = mOldDir
-        Directory.Delete(Path.GetDirectoryName(mRun), True)
     End Sub
-
-    ''' <summary>Starts the wizard on a card with the given stand-in options; the user picks channel 1.</summary>
-    Private Sub Start_Program(ByVal ParamArray options() As String)
-        mLink = New ControllerLink(3, options)
-        mLink.SetLoad(100000, 100000, 100000, 100000)
-        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
-        L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
-        L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
-        P.iPARAM_LOCK_Status = 0 : P.Flag_PARAM_LOCK_CORRECT_PW = False
-        Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
-        app.GetType().GetMethod("OnCreateMainForm", F).Invoke(app, Nothing)
-        m = V.Master_M_Form
-        User()
-        m.Show()
-        Assert.True(Until(Function() m.CurStep = 1 AndAlso m.Visible AndAlso m.TimerMainLoop.Enabled, 60000))
-    End Sub
-
-    Private Sub User()
-        mUser = New Timer With {.Interval = 100}
-        AddHandler mUser.Tick,
-            Sub()
-                If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
-                Dim dlg As FrmSelectChannel = Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)
-                If dlg IsNot Nothing AndAlso dlg.btnChannels(1) IsNot Nothing Then dlg.btnChannels(1).PerformClick()
-                If V.zast2.btnOk.Visible AndAlso Not L.Zast_Close_Flag Then V.zast2.btnOk.PerformClick()
-                Dim pw As LORRALOR.FrmPassword = Application.OpenForms.OfType(Of LORRALOR.FrmPassword)().FirstOrDefault(Function(f) f.Visible)
-                If pw IsNot Nothing Then
-                    For Each sWord As String In If(mWords.Count > 0, mWords.Dequeue(), "").Split("|"c)
-                        pw.txtPassword.Text = sWord
-                        mTyped.Add(sWord & " " & pw.btnOK_Password.Enabled)
-                    Next
-                    If pw.btnOK_Password.Enabled Then pw.btnOK_Password.PerformClick() Else pw.btnCancel.PerformClick()
-                End If
-                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
-                If box IsNot Nothing Then
-                    mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
-                    box.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Last().PerformClick()
-                End If
-            End Sub
-        mUser.Start()
-    End Sub
-
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
-        Dim limit As Date = Now.AddMilliseconds(ms)
-        While Not cond() AndAlso Now < limit
-            L.Delay(20)
-        End While
-        Return cond()
-    End Function
-
-    Private Function Invoke(ByVal sName As String, ByVal ParamArray args() As Object) As Object
-        Return GetType(frm_LCIC_4CH_CALIB).GetMethod(sName, F).Invoke(m, args)
-    End Function
-
-    Private Sub Key(ByVal k As Keys)
-        Invoke("OnKeyDown", New KeyEventArgs(k))
-    End Sub
-
-    Private Function Weight() As String
-        Return m.DLED_Weight.Text.Trim()
-    End Function
 
     <Fact>
     Public Sub Job3_a_locked_board_asks_for_its_password_and_the_right_one_unlocks_until_the_countdown_ends()
@@ -220,7 +123,7 @@ Public Class VelnerioMenuTests
         File.Move("COM3", "COM3.away")
         m.btnSuspendResume.PerformClick()
         Assert.True(Until(Function() m.btnSuspendResume.Text = "Resume"))
-        Assert.True(CBool(GetType(frm_LCIC_4CH_CALIB).GetField("Board_isBuzy_by_another_Application", F).GetValue(m)))
+        Assert.True(CBool(Field("Board_isBuzy_by_another_Application")))
         File.Move("COM3.away", "COM3")
         m.btnSuspendResume.PerformClick()
         Assert.Equal("Suspend", m.btnSuspendResume.Text)
@@ -258,7 +161,7 @@ Public Class VelnerioMenuTests
         m.cmShowAllChannalsWgt.MenuItems.Cast(Of MenuItem)().Single(Function(i) i.Text = "Click to show all channels").PerformClick()
         Assert.True(m.GrShowAllChannels.Visible And Not m.GrCurrentReading.Visible)
         Assert.True(Until(Function() CDbl(m.LED_Chan1Wgt.Text) = 50 And CDbl(m.LED_Chan2Wgt.Text) = 70))
-        GetType(Control).GetMethod("OnClick", F).Invoke(m.GrShowAllChannels, {EventArgs.Empty})
+        Click(m.GrShowAllChannels)
         Assert.True(m.GrCurrentReading.Visible And Not m.GrShowAllChannels.Visible)
         mLink.SetLoad(106000, 107000)
         Assert.True(Until(Function() Weight() = "60"))

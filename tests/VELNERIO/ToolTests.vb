@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 Imports Xunit
 Imports VELNERIO
 Imports V = VELNERIO.GlobalConsts
@@ -14,102 +13,10 @@ Imports L = LORRALOR.GlobalConsts
 ''' </summary>
 <Collection("PortDialog")>
 Public Class VelnerioToolTests
-    Implements IDisposable
-
-    Private Const F As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
-    Private ReadOnly mOldDir As String = Environment.CurrentDirectory
-    Private ReadOnly mRun As String = Path.Combine(Path.GetTempPath(), "velnerio" & Guid.NewGuid().ToString("N"), "bin")
-    Private ReadOnly mWatchdog As New Threading.Timer(Sub(o) Environment.Exit(3), Nothing, 170000, Threading.Timeout.Infinite)
-    Private mLink As ControllerLink
-    Private mUser As Timer
-    Private m As frm_LCIC_4CH_CALIB
-    ''' <summary>Answers for the next message boxes, in turn, and the texts of the boxes answered.</summary>
-    Private ReadOnly mAnswers As New Queue(Of String)
-    Private ReadOnly mBoxes As New List(Of String)
-
-    Public Sub New()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If f.GetType().Assembly IsNot GetType(frm_LCIC_4CH_CALIB).Assembly Then f.Dispose()
-        Next
-        Directory.CreateDirectory(mRun)
-        Environment.CurrentDirectory = mRun
-        L.Appldir = mRun
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mWatchdog.Dispose()
-        If mUser IsNot Nothing Then mUser.Dispose()
-        L.MasterForm_Flag = True
-        If L.m_CommPort IsNot Nothing Then L.m_CommPort.Close()
-        If m IsNot Nothing Then
-            m.TimerMainLoop.Enabled = False
-            NLSA()?.Dispose()
-            V.Lib_Calib_Form?.Dispose() : V.Lib_Calib_Form = Nothing
-            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                If Not TypeOf f Is FrmSelectChannel Then f.Dispose()
-            Next
-            m.Dispose()
-        End If
-        If mLink IsNot Nothing Then mLink.Dispose()
-        Environment.CurrentDirectory = mOldDir
-        Directory.Delete(Path.GetDirectoryName(mRun), True)
-    End Sub
-
-    ''' <summary>Starts the wizard on a WIM card (V3.128) and picks channel 1, as VelnerioJobTests does.</summary>
-    Private Sub Start_Program(ByVal ParamArray options() As String)
-        mLink = New ControllerLink(3, options)
-        mLink.SetLoad(100000)
-        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
-        L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
-        L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
-        LORRALOR.ParamLockPW.iPARAM_LOCK_Status = 0 : LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
-        Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
-        app.GetType().GetMethod("OnCreateMainForm", F).Invoke(app, Nothing)
-        m = V.Master_M_Form
-        User()
-        m.Show()
-        Assert.True(Until(Function() m.CurStep = 1 AndAlso m.Visible AndAlso m.TimerMainLoop.Enabled, 60000))
-    End Sub
-
-    ''' <summary>The user: splash, channel 1, the warning's OK, and the message boxes from mAnswers (else the last button).</summary>
-    Private Sub User()
-        mUser = New Timer With {.Interval = 100}
-        AddHandler mUser.Tick,
-            Sub()
-                If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
-                Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)?.btnChannels(1)?.PerformClick()
-                If V.zast2.btnOk.Visible AndAlso Not L.Zast_Close_Flag Then V.zast2.btnOk.PerformClick()
-                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
-                If box IsNot Nothing AndAlso box.Visible Then
-                    mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
-                    Dim sButton As String = If(mAnswers.Count > 0, mAnswers.Dequeue(), "")
-                    box.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Last(Function(b) sButton = "" Or b.Text.Replace("&", "") = sButton).PerformClick()
-                End If
-            End Sub
-        mUser.Start()
-    End Sub
-
-    Private Shared Function Until(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
-        Dim limit As Date = Now.AddMilliseconds(ms)
-        While Not cond() AndAlso Now < limit
-            L.Delay(20)
-        End While
-        Return cond()
-    End Function
+    Inherits WizardRun
 
     Private Function NLSA() As frmNonLinearScaleAdjustment
-        Return CType(GetType(frm_LCIC_4CH_CALIB).GetField("frm_NonLinearScaleAdjustment", F).GetValue(m), frmNonLinearScaleAdjustment)
-    End Function
-
-    ''' <summary>Registers of the controller, read as the program reads them, between two passes of its main loop.</summary>
-    Private Function Board(ByVal ParamArray iRegs() As Integer) As String()
-        Dim s As String = "", bLoop As Boolean = m.TimerMainLoop.Enabled
-        m.TimerMainLoop.Enabled = False
-        Board = iRegs.Select(Function(r)
-                                 m.Read_LCIC_WIM("R" & r & vbCr, m.LBLWork, "0.######", s, "-1")
-                                 Return m.LBLWork.Text
-                             End Function).ToArray()
-        m.TimerMainLoop.Enabled = bLoop
+        Return CType(Field("frm_NonLinearScaleAdjustment"), frmNonLinearScaleAdjustment)
     End Function
 
     ''' <summary>Step 2 with the given name and maximum load, zero and weight skipped, saved at step 5 (Yes, stay).</summary>
@@ -201,7 +108,7 @@ Public Class VelnerioToolTests
         m.btnNext.PerformClick()
         Assert.True(m.ChkFast_digital_calibration.Visible)
         mAnswers.Enqueue("Yes")
-        GetType(Control).GetMethod("OnClick", F).Invoke(m.ChkFast_digital_calibration, {EventArgs.Empty})
+        Click(m.ChkFast_digital_calibration)
         Assert.True(m.ChkFast_digital_calibration.Checked)
         Assert.True(m.txtLoadCellmV_V_REAL.Visible And m.txtZeroBalance_REAL.Visible)
         m.txtLoadCellmV_V_REAL.Text = "2.5" : m.txtZeroBalance_REAL.Text = "1"
@@ -221,7 +128,7 @@ Public Class VelnerioToolTests
         Start_Program()
         m.btnNext.PerformClick() : m.btnNext.PerformClick() : m.btnSkip.PerformClick() : m.btnSkip.PerformClick()
         Assert.True(Until(Function() m.CurStep = 5))
-        GetType(frm_LCIC_4CH_CALIB).GetMethod("OnKeyDown", F).Invoke(m, {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Key(Keys.Control Or Keys.S)
         Assert.True(m.Gr_SerialNumber.Visible)
         m.txtSerialNumber.Text = "SN12345" : m.txtCalibCounter.Text = "7"
         m.btnSerialNumber.PerformClick()
@@ -230,7 +137,7 @@ Public Class VelnerioToolTests
         Assert.Equal({"5459505", "3289908", "53", "0", "12345", "7"}, Board(966, 967, 968, 969, 965, 1009))
         Assert.Equal({"SN12345", "000007"}, {m.LbLSerialNumberD.Text, m.LbLCounterD.Text})
         ' Reference calibration: the current one with the load cell output entered, saved with the calibration.
-        GetType(Control).GetMethod("OnClick", F).Invoke(m.ChkSIM_CALIB, {EventArgs.Empty})
+        Click(m.ChkSIM_CALIB)
         Assert.True(m.txtLoadCellOutput_SIM.Visible)
         m.txtLoadCellOutput_SIM.Text = "1.8"
         Assert.True(m.btnNext.Enabled)
@@ -242,14 +149,11 @@ Public Class VelnerioToolTests
     End Sub
 
     ''' <summary>A wizard window that has not started (no board), the main window of the forms it opens.</summary>
-    Private Sub Bare()
-        m = New frm_LCIC_4CH_CALIB
-        V.Master_M_Form = m : V.zast2 = New frmWelcome
-        V.Init_Resolution()
-        LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = True
+    Protected Overrides Sub Bare()
+        MyBase.Bare()
+        V.Master_M_Form = m
         L.Full_Library_Dir_name = CurDir() & "\Library"
         m.txtMaximumLoad.Text = "1000" : m.txtLoadCellsCapacity.Text = "2000" : m.CbxResolution.Text = "1" : m.Cbx_Unit.Text = "kg"
-        User()
     End Sub
 
     <Fact>
@@ -288,7 +192,7 @@ Public Class VelnerioToolTests
     Public Sub Rule_a_non_linear_table_is_refused_where_a_rows_slope_deviates_more_than_the_boards_limit(ByVal sCard As String, ByVal fMaxSlope As Single, ByVal bRefused As Boolean)
         Bare()
         Dim n As New frmNonLinearScaleAdjustment
-        GetType(frm_LCIC_4CH_CALIB).GetField("frm_NonLinearScaleAdjustment", F).SetValue(m, n)
+        SetField("frm_NonLinearScaleAdjustment", n)
         m.fNLC_MaxSlope = fMaxSlope
         n.txtTableSizeUser.Text = "3"
         For i As Integer = 0 To 3
