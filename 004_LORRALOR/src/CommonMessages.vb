@@ -81,6 +81,13 @@ Public Module CommonMessages
     Public sLang_Missing_files As String = ""
     Public sLang_Faulty_files As String = ""
 
+    ''' <summary>Lists the language folders (sLangDir &amp; name) and reads the chosen language from sFull_Path_Lang_txt.</summary>
+    Public Sub Read_Language_Choice()
+        If IO.Directory.Exists(sLangDir) Then LangDirs = Array.ConvertAll(IO.Directory.GetDirectories(sLangDir), Function(d) sLangDir & IO.Path.GetFileName(d))
+        If IO.File.Exists(sFull_Path_Lang_txt) Then sStart_Lang = IO.File.ReadAllLines(sFull_Path_Lang_txt)(0).Trim()
+        sLast__Lang = sStart_Lang
+    End Sub
+
     ''' <summary>
     ''' Ctrl+L shows or hides the language button; shown, the error line names missing or faulty
     ''' language files.

@@ -146,13 +146,11 @@ Public Module GlobalConsts
     ''' sFull_Path_Lang_txt. When that folder is there, the language files are read from it.
     ''' </summary>
     Public Sub Init_Languages()
-        If Directory.Exists(sLangDir) Then LangDirs = Directory.GetDirectories(sLangDir)
+        Read_Language_Choice()
         For i As Integer = 0 To LangDirs.Length - 1
             If Not (File.Exists(Path.Combine(LangDirs(i), Messages.csApplication_Messages_txt)) And File.Exists(Path.Combine(LangDirs(i), Messages.csApplication_Tooltips_txt)) _
                     And File.Exists(Path.Combine(LangDirs(i), Messages.csApplication_Controls_txt))) Then LangDirs(i) = sLangDir & sInvalid_Lang
         Next
-        If File.Exists(sFull_Path_Lang_txt) Then sStart_Lang = File.ReadAllLines(sFull_Path_Lang_txt)(0).Trim()
-        sLast__Lang = sStart_Lang
         If Array.IndexOf(LangDirs, sLangDir & sStart_Lang) >= 0 Then
             Messages.sApplication_Messages_txt = sLangDir & sStart_Lang & "\" & Messages.csApplication_Messages_txt
             Messages.sApplication_Tooltips_txt = sLangDir & sStart_Lang & "\" & Messages.csApplication_Tooltips_txt

@@ -12,9 +12,7 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             Master_M_Form = New Global.VELNERIO.frm_LCIC_4CH_CALIB
             ' The language folders fill the language menu (Ctrl+L shows its button); Language.txt holds the choice.
-            If IO.Directory.Exists(sLangDir) Then LangDirs = Array.ConvertAll(IO.Directory.GetDirectories(sLangDir), Function(d) sLangDir & IO.Path.GetFileName(d))
-            If IO.File.Exists(sFull_Path_Lang_txt) Then sStart_Lang = IO.File.ReadAllLines(sFull_Path_Lang_txt)(0).Trim()
-            sLast__Lang = sStart_Lang
+            Read_Language_Choice()
             Master_M_Form.CreateItems4LangCMenu()
             zast2 = New Global.VELNERIO.frmWelcome
             F_SEL_PRT = New Global.LORRALOR.frmInitLCICPort
