@@ -541,6 +541,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                     End If
                 Case Keys.L
                     CommonMessages.Do_CTRL_L(btnLang, lblErrMessage)
+                    btnLang.Location = New Point(ClientSize.Width - btnLang.Width, ClientSize.Height - btnLang.Height)
                 Case Keys.O
 
                 Case Keys.E
@@ -557,6 +558,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                             frm_NonLinearScaleAdjustment.Dispose()
                             FlagOpenNonLinearScaleAdjustment = False
                         End If
+                        Calib_ACtivate()
 
                     End If
                 Case Keys.D1

@@ -25,8 +25,8 @@ Partial Public Class frm_LCIC_4CH_CALIB
         ' Activated again. The check above then returns at once, so the body is not re-entered
         ' while it runs, and it does not repeat on later activations unless the flag is cleared.
         Activated_form_Flag = True
-        ' The main loop stays off while the start talks to the board (Ctrl+E runs it again from a
-        ' later activation); do_A2D_WGT starts the loop again.
+        ' The main loop stays off while the start talks to the board (Ctrl+E runs it again); do_A2D_WGT
+        ' starts the loop again.
         TimerMainLoop.Enabled = False
         Dim OS_Name As String
 
