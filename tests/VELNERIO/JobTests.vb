@@ -181,23 +181,21 @@ Public Class VelnerioJobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_Ctrl_2_switches_to_channel_2_and_Ctrl_E_offers_the_channels_again()
+    Public Sub Job7_Ctrl_E_offers_the_channels_again_and_Ctrl_3_switches_to_channel_3()
         Start_Program()
         mLink.SetLoad(100000, 107000, 103000)
-        Key(Keys.Control Or Keys.D2)
-        Assert.True(Until(Function() V.giCurChan = 2 AndAlso m.CurStep = 1 AndAlso m.TimerMainLoop.Enabled, 60000))
-        Assert.Equal("Current reading (Channel#2)", m.GrCurrentReading.Text)
-        Assert.True(Until(Function() Weight() = "70"))
-        Assert.Equal(4, mChannels.Count)
         mAnswers.Enqueue("OK")
-        mUserChannel = 3
+        mUserChannel = 2
         Key(Keys.Control Or Keys.E)
-        ' The start runs again when the window is next activated (here the window manager's part).
-        GetType(Form).GetMethod("OnActivated", F).Invoke(m, {EventArgs.Empty})
-        Assert.True(Until(Function() V.giCurChan = 3 AndAlso m.CurStep = 1 AndAlso m.TimerMainLoop.Enabled, 60000))
+        Assert.True(Until(Function() V.giCurChan = 2 AndAlso m.CurStep = 1 AndAlso m.TimerMainLoop.Enabled, 60000))
+        Assert.Equal("Current channel is 1. Click 'Ok' to select another channel.", mBoxes(0))
         Assert.Equal(8, mChannels.Count)
+        Assert.Equal("Ch2", m.LbLCalibrationNameD.Text)
+        Assert.True(Until(Function() Weight() = "70" AndAlso m.GrCurrentReading.Text = "Current reading (Channel#2)"))
+        Key(Keys.Control Or Keys.D3)
+        Assert.True(Until(Function() V.giCurChan = 3 AndAlso m.CurStep = 1 AndAlso m.TimerMainLoop.Enabled, 60000))
         Assert.True(Until(Function() Weight() = "30"))
-        Assert.Equal("Current channel is 2. Click 'Ok' to select another channel.", mBoxes(0))
+        Assert.Equal(8, mChannels.Count)
     End Sub
 
     <Fact>

@@ -139,17 +139,26 @@ Public Class VelnerioMenuTests
         Start_Program()
         Assert.False(m.btnLang.Visible)
         Key(Keys.Control Or Keys.L)
-        Assert.True(m.btnLang.Visible)
-        Dim items() As MenuItem = m.CMLang.MenuItems.Cast(Of MenuItem)().OrderBy(Function(i) i.Text).ToArray()
-        Assert.Equal({"DEUTSCH", "ENGLISH"}, items.Select(Function(i) i.Text).ToArray())
-        items(0).PerformClick()
+        Assert.True(m.btnLang.Visible And m.ClientRectangle.Contains(m.btnLang.Bounds))
+        ' The user clicks the button and picks DEUTSCH from the menu it opens, with the arrow keys and Enter.
+        Dim shown() As String = {}
+        AddHandler m.CMLang.Popup, Sub()
+                                       shown = m.CMLang.MenuItems.Cast(Of MenuItem)().Select(Function(i) i.Text).ToArray()
+                                       SendKeys.Send(String.Concat(Enumerable.Repeat("{DOWN}", Array.IndexOf(shown, "DEUTSCH") + 1)) & "{ENTER}")
+                                   End Sub
+        m.btnLang.PerformClick()
+        Assert.Equal({"DEUTSCH", "ENGLISH"}, shown.OrderBy(Function(s) s).ToArray())
+        Assert.True(Until(Function() mBoxes.Count > 0))
         Assert.Equal("DEUTSCH", File.ReadAllText(Path.Combine(mRun, "Language.txt")).Trim())
+        Dim items() As MenuItem = m.CMLang.MenuItems.Cast(Of MenuItem)().OrderBy(Function(i) i.Text).ToArray()
         Assert.True(items(0).Checked And Not items(1).Checked)
         Assert.Equal({CM.MsgLangChanged}, mBoxes.ToArray())
         ' The language the program started with needs no notice.
         items(1).PerformClick()
         Assert.Equal("ENGLISH", File.ReadAllText(Path.Combine(mRun, "Language.txt")).Trim())
         Assert.Single(mBoxes)
+        Key(Keys.Control Or Keys.L)
+        Assert.False(m.btnLang.Visible)
     End Sub
 
     <Fact>

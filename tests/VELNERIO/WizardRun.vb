@@ -110,7 +110,7 @@ Public MustInherit Class WizardRun
                     Next
                     If pw.btnOK_Password.Enabled Then pw.btnOK_Password.PerformClick() Else pw.btnCancel.PerformClick()
                 End If
-                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm")
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible And f.GetType().Name = "MessageBoxForm" And Form.ActiveForm Is f)
                 If box IsNot Nothing Then
                     ' A box no answer waits for gets its last button (OK, No or Cancel): the test fails, not hangs.
                     mBoxes.Add(CStr(box.GetType().GetField("msgbox_text", F).GetValue(box)))
@@ -151,8 +151,10 @@ Public MustInherit Class WizardRun
         Return GetType(frm_LCIC_4CH_CALIB).GetMethod(sName, F).Invoke(m, args)
     End Function
 
+    ''' <summary>The user clicks into the wizard's window (where nothing there has the focus) and presses Ctrl and the key of k (a letter or digit).</summary>
     Protected Sub Key(ByVal k As Keys)
-        Invoke("OnKeyDown", New KeyEventArgs(k))
+        If Not m.ContainsFocus Then m.Focus()
+        SendKeys.SendWait("^" & LCase(ChrW(k And Keys.KeyCode)))
     End Sub
 
     Protected Shared Sub Click(ByVal c As Control)
