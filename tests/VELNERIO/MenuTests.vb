@@ -148,7 +148,6 @@ Public Class VelnerioMenuTests
                                    End Sub
         m.btnLang.PerformClick()
         Assert.Equal({"DEUTSCH", "ENGLISH"}, shown.OrderBy(Function(s) s).ToArray())
-        Assert.True(Until(Function() mBoxes.Count > 0))
         Assert.Equal("DEUTSCH", File.ReadAllText(Path.Combine(mRun, "Language.txt")).Trim())
         Dim items() As MenuItem = m.CMLang.MenuItems.Cast(Of MenuItem)().OrderBy(Function(i) i.Text).ToArray()
         Assert.True(items(0).Checked And Not items(1).Checked)

@@ -87,7 +87,7 @@ Public MustInherit Class WizardRun
     ''' <summary>
     ''' The user: clicks the splash once it waits, the channel's button once the dialog is up, the
     ''' warning's OK, types mWords into the password window (OK when it is enabled, else Cancel),
-    ''' and answers message boxes from mAnswers.
+    ''' and answers message boxes from mAnswers once the window manager has made them active.
     ''' </summary>
     Protected Sub User()
         mUser = New Timer With {.Interval = 100}
