@@ -552,6 +552,13 @@ next_iteration2:
 ' highlighted row may now be a different port.
 next_iteration5:
         gSelectedPort = -1
+        ' Asked again after the main window refused the pick: that pick is undone, and the list is
+        ' drawn again without the refused port.
+        User_clicked_When_Connect_Flag = False
+        If Flag_Port_already_selected Then
+            Flag_Port_already_selected = False
+            ShowPorts(Disconnect_mode)
+        End If
         F_SEL_PRT.Show()
 
         Dim StartCount As Integer = GetTickCount()
