@@ -287,6 +287,7 @@ Public Class FrmDataLoggerParameters
     End Sub
 
     Private Sub RB_Log_ALL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_ALL.Click
+        Master_M_Form.iSelectedRange = 3
         Show_Hide_Log_Wgt_limits(False)
         Call Do_btnSave2fileDLconfig_Enabled(True)
         ' A sampling-rate box painted yellow keeps its error when switching to "No".
@@ -296,6 +297,7 @@ Public Class FrmDataLoggerParameters
     End Sub
 
     Private Sub RB_Log_IN_Click2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_IN.Click
+        Master_M_Form.iSelectedRange = 1
         Show_Hide_Log_Wgt_limits(True)
 
         Flag_RB_LOG2 = True
@@ -306,6 +308,7 @@ Public Class FrmDataLoggerParameters
 
     Private Sub RB_Log_OUT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RB_Log_OUT.Click
         Flag_RB_LOG2 = True
+        Master_M_Form.iSelectedRange = 2
         Show_Hide_Log_Wgt_limits(True)
 
         TimerDDLL.Enabled = True
