@@ -120,6 +120,22 @@ Public Class DataLoggerTests
         Assert.Equal("Not logging, last log: " & Path.GetFileName(Directory.GetFiles(mRun, "DataLog_*.txt").Single()), master.LbLLogState.Text)
     End Sub
 
+    ''' <summary>Issue 15: "Inside" / "Outside" chosen in the parameters while logging (50 kg, range 20..80).</summary>
+    <Fact>
+    Public Sub Job2_a_rule_chosen_while_logging_marks_from_the_next_sample_on()
+        Dim master As FrmDataLogger = Start_Program(105000)
+        master.MenuDataLoggerParam.PerformClick()
+        Dim f As FrmDataLoggerParameters = Opened(Of FrmDataLoggerParameters)()
+        master.MenuStartLogging.PerformClick()
+        For Each rb As RadioButton In {f.RB_Log_IN, f.RB_Log_OUT, f.RB_Log_IN}
+            rb.PerformClick()
+            Delay(600)
+        Next
+        master.MenuStopLogging.PerformClick()
+        Dim sWeights() As String = File.ReadAllLines(Directory.GetFiles(mRun, "DataLog_*.txt").Single()).Skip(1).Select(Function(s) s.Split(vbTab)(1)).ToArray()
+        Assert.Equal({"50 <<<", "50", "50 <<<"}, sWeights.Where(Function(w, i) i = 0 OrElse w <> sWeights(i - 1)))
+    End Sub
+
     <Fact>
     Public Sub Job3_the_graph_follows_the_load_pauses_resizes_and_copies_the_log()
         Dim master As FrmDataLogger = Start_Program(105000)

@@ -52,11 +52,11 @@ Public Class PortDialogTests
         Return Master_M_Form
     End Function
 
-    ''' <summary>The user's step, done once the port dialog is on the screen.</summary>
-    Private Sub OnDialog(ByVal act As Action)
+    ''' <summary>The user's step, done once the port dialog is on the screen (and ready holds).</summary>
+    Private Sub OnDialog(ByVal act As Action, Optional ByVal ready As Func(Of Boolean) = Nothing)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
-                               If F_SEL_PRT Is Nothing OrElse Not F_SEL_PRT.Visible Then Exit Sub
+                               If F_SEL_PRT Is Nothing OrElse Not F_SEL_PRT.Visible OrElse Not (ready Is Nothing OrElse ready()) Then Exit Sub
                                t.Stop()
                                act()
                            End Sub
@@ -68,10 +68,10 @@ Public Class PortDialogTests
         F_SEL_PRT.Port_LIST.SelectedIndex = F_SEL_PRT.Port_LIST.FindStringExact(sPort)
     End Sub
 
-    ''' <summary>A mouse click on a row: highlight, then the list's Click.</summary>
+    ''' <summary>A mouse click on a row as Mono's list gives it: the list's Click, then the highlight's events.</summary>
     Private Shared Sub ClickRow(ByVal sPort As String)
-        Highlight(sPort)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F_SEL_PRT.Port_LIST, {EventArgs.Empty})
+        Highlight(sPort)
     End Sub
 
     ''' <summary>Makes COM&lt;n&gt; a serial port that is not USB ("Communications Port").</summary>
@@ -114,6 +114,30 @@ Public Class PortDialogTests
             dlg.Read_Fast_start_param()
             Assert.False(dlg.ChkFast_Start_Selected_Port.Checked)
         End Using
+    End Sub
+
+    ''' <summary>Issue 15: a port the main window refuses as no LCIC-4CH leaves the list, and the next click is tried.</summary>
+    <Fact>
+    Public Sub Job1_after_a_port_that_is_no_LCIC_4CH_the_next_pick_is_tried()
+        Dim sListed As String = ""
+        Dim info As New ProcessStartInfo("socat", "pty,raw,echo=0,link=COM4 EXEC:cat") With {.UseShellExecute = False}
+        Using other As Process = Process.Start(info), link As New ControllerLink(3)
+            While Not File.Exists("COM4")
+                Threading.Thread.Sleep(50)
+            End While
+            OnDialog(Sub()
+                         ClickRow("USB Serial Port (COM4)")
+                         OnDialog(Sub()
+                                      sListed = String.Join("|", F_SEL_PRT.Port_LIST.Items.Cast(Of String)())
+                                      ClickRow("USB Serial Port (COM3)")
+                                  End Sub, Function() gSelectedPort = -1)   ' asked again
+                     End Sub)
+            Dim master As FrmDataLogger = NewProgram()
+            Assert.Equal("This port is not connected to LCIC-4CH." & vbCr & "Select, please, another port", TorlatoJobTests.Answer("OK", AddressOf master.Show))
+            Assert.Equal(3, master.m_LCICPort)
+            Process.Start("kill", other.Id.ToString()).WaitForExit()
+        End Using
+        Assert.Equal("Communications Port (COM1)|USB Serial Port (COM3)", sListed)
     End Sub
 
     <Fact>
