@@ -80,6 +80,14 @@ Public Class OUTPUT4
 
     End Sub
 
+    ''' <summary>
+    ''' Hidden, the window gives the keyboard back to the main window: Create_Output4_Form shows and
+    ''' hides it at once, and under Mono its box keeps the focus, or gets it when the window is activated late.
+    ''' </summary>
+    Private Sub OUTPUT4_Hidden(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged, Me.Activated
+        If Not Visible Then Master_M_Form.Activate() : Master_M_Form.Focus()
+    End Sub
+
     Private Sub txtOutput4onAfterEndFiLL_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOutput4onAfterEndFiLL.GotFocus
         ParamLockPW.Update_PW_Timeout()
     End Sub

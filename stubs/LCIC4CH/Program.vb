@@ -65,6 +65,9 @@ Module Program
         "101=0 102=0 103=0 104=0 111=0 112=0 113=0 114=0 115=115200 116=0 121=0 140=1 190=12345 301=0 303=500 304=0 309=0 312=0 315=1 317=0 " &
         "321=100 323=20 329=170 331=0 333=0 356=4 357=1000 358=100 359=1000 360=5000 361=1 363=112 364=170 365=0 810=500 811=100 812=200 " &
         "813=100 820=500 821=100 822=200 823=100 939=0 940=0 941=30 945=30 965=12345 968=0 971=10 972=5 973=100 974=0 1068=0 1201=10 1211=10"
+    ' A Fill card (type 1) also holds its filling parameters, the setpoints within its maximum load (register 1004).
+    Const FillRegs As String = "1080=3000 1081=1 1082=1 1083=1 1084=1 1085=15 1086=20 1087=10 1088=10 1091=10 1094=3 1095=0 1096=1 1097=10 " &
+        "1098=1 1099=500 1100=1500 1101=1000 1102=500 1103=800 1116=3000 1117=1"
 
     Class Wheel
         Public Side As String, W As Double, Spd As Double, Md As String
@@ -93,7 +96,7 @@ Module Program
             End Select
         Next
         If VersionNo = "" Then VersionNo = Versions(CardType)
-        For Each p In GlobalRegs.Split(" "c)
+        For Each p In (GlobalRegs & If(CardType = 1, " " & FillRegs, "")).Split(" "c)
             Regs(CInt(p.Split("="c)(0))) = Single.Parse(p.Split("="c)(1), Inv)
         Next
         For ch = 1 To 4

@@ -111,6 +111,12 @@ Public Class MultimediaButton
         MyBase.OnMouseUp(e)
     End Sub
 
+    ''' <summary>Space clicks the focused button, as on a push button; the form's KeyPreview sees the key first.</summary>
+    Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
+        MyBase.OnKeyUp(e)
+        If e.KeyCode = Keys.Space Then OnClick(EventArgs.Empty)
+    End Sub
+
     Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
         Invalidate()
         MyBase.OnTextChanged(e)
