@@ -159,9 +159,10 @@ Public Class TorlatoJobTests
         Dim m As FrmTORLATOS = Start_Program(1)
         Assert.Contains("Controller-Version LCIC-4CH-V1.250", m.Text)
         Assert.True(m.FraFillingDefinition.Visible And Not m.GrWim_Parameters.Visible)
-        ' The fresh card holds no filling values: the program writes its defaults and shows them.
-        Assert.Equal({"1000", "2000", "3000", "10", "20", "15"}, {m.txtSetpoint1.Text, m.txtSetpoint2.Text, m.txtSetpoint3.Text, m.txtBufferSize.Text, m.txtTareHiLimit.Text, m.txtTareLoLimit.Text})
-        Assert.Equal({"1000", "20", "15"}, {Board(1101), Board(1086), Board(1085)})
+        ' The card's filling values, within its maximum load: none is marked, Save waits for an edit.
+        Assert.Equal({"1000", "500", "800", "10", "20", "15"}, {m.txtSetpoint1.Text, m.txtSetpoint2.Text, m.txtSetpoint3.Text, m.txtBufferSize.Text, m.txtTareHiLimit.Text, m.txtTareLoLimit.Text})
+        Assert.Equal(Color.White, m.txtFill_Timeout_sec.BackColor)
+        Assert.False(m.btnSaveToBoard.Enabled)
         Assert.True(m._OptFillingBy_1.Checked)
     End Sub
 
@@ -272,12 +273,6 @@ Public Class TorlatoJobTests
 
     <Fact>
     Public Sub Job4_a_Fill_card_checks_the_tare_limits_and_undoes_and_redoes_edits()
-        ' The fresh card gets the filling defaults at the first start (Job1); setpoints 2 and 3 are
-        ' then brought within the card's maximum load (1000), so the second start shows all plain.
-        Dim sAnswer As String = ""
-        Start_Program(1).Write_LCIC_WIM("W1102" & vbCr & "500" & vbCr, Master_M_Form.LBLWork, "0", sAnswer)
-        Master_M_Form.Write_LCIC_WIM("W1103" & vbCr & "800" & vbCr, Master_M_Form.LBLWork, "0", sAnswer)
-        Close_Program()
         Dim m As FrmTORLATOS = Start_Program(1)
         m.txtTareLoLimit.Text = "30"
         Click(m.btnSaveToBoard)

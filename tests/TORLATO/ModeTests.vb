@@ -91,8 +91,6 @@ Public Class TorlatoModeTests
     <Fact>
     Public Sub Job2_Output4_options_are_edited_undone_saved_and_closing_with_changes_asks()
         Dim m As FrmTORLATOS = mJobs.Start_Program(1)
-        ' The fresh Fill card's setpoints 2 and 3 exceed its maximum load (1000): the user lowers them.
-        m.txtSetpoint2.Text = "500" : m.txtSetpoint3.Text = "800"
         Assert.True(Until(Function() m.frm_Output4 IsNot Nothing))
         Dim o As OUTPUT4 = m.frm_Output4
         Assert.False(o.Visible)

@@ -1,0 +1,69 @@
+Imports Xunit
+Imports TORLATO
+Imports Tests.TorlatoJobTests
+
+''' <summary>
+''' Issue 18's jobs: the first Save on a Fill card, and keys and typing that reach the main window,
+''' from the program's start as TorlatoJobTests starts it. Keys go through the input path
+''' (SendKeys: to the control that holds the focus, the form's KeyPreview first).
+''' </summary>
+<Collection("PortDialog")>
+Public Class TorlatoKeyTests
+    Implements IDisposable
+
+    Private ReadOnly mJobs As New TorlatoJobTests
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mJobs.Dispose()
+    End Sub
+
+    ''' <summary>The program's start; on a Fill card the Advanced window is made (shown and hidden) by the main loop.</summary>
+    Private Function Start(ByVal iType As Integer) As FrmTORLATOS
+        Dim m As FrmTORLATOS = mJobs.Start_Program(iType)
+        Assert.True(Until(Function() iType <> 1 Or m.frm_Output4 IsNot Nothing))
+        Until(Function() False, 1500)   ' its late activation, if any
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub Job1_a_Fill_card_writes_the_edited_values_at_the_first_Save()
+        Dim m As FrmTORLATOS = Start(1)
+        m.txtSlowSpeedAmount.Text = "25"
+        m.txtWeightInterval.Text = "2.5"
+        Click(m.btnSaveToBoard)
+        Assert.True(CBool(Field("Save_Board_Flag")))
+        Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
+        Assert.Equal({"25", "2.5"}, {Board(1091), Board(1098)})
+        Assert.Equal({"25.00", "2.50"}, {m.txtSlowSpeedAmount.Text, m.txtWeightInterval.Text})
+    End Sub
+
+    <Theory, InlineData(1), InlineData(3)>
+    Public Sub Job2_Ctrl_D_asks_at_the_start_and_with_Save_focused_Enter_focuses_Save_after_an_edit_and_Space_saves(ByVal iType As Integer)
+        Dim m As FrmTORLATOS = Start(iType)
+        Dim ask As Action = Sub() SendKeys.SendWait("^d")
+        Assert.Contains("default values", Answer("No", ask))
+        Dim box As TextBox = If(iType = 1, m.txtSlowSpeedAmount, m.txtThreshold)
+        box.Select()
+        box.Text = "25"
+        SendKeys.SendWait("{ENTER}")
+        Assert.True(m.btnSaveToBoard.Focused)
+        Assert.Contains("default values", Answer("No", ask))
+        Assert.True(m.btnSaveToBoard.Focused)
+        SendKeys.SendWait(" ")
+        Assert.True(CBool(Field("Save_Board_Flag")))
+    End Sub
+
+    <Fact>
+    Public Sub Job3_a_name_typed_into_the_library_box_lands_there_and_Advanced_opens_from_its_button()
+        Dim m As FrmTORLATOS = Start(1)
+        Click(m.ChkSave2Library)
+        m.txtLibName.Select()   ' what a click into the box does
+        SendKeys.SendWait("Recipe")
+        Assert.Contains("Recipe", m.txtLibName.Text)
+        Assert.False(m.frm_Output4.Visible)
+        Assert.Equal("3000", m.frm_Output4.txtOutput4onAfterEndFiLL.Text)
+        Click(m.BtnOutput4)
+        Assert.True(m.frm_Output4.Visible)
+    End Sub
+
+End Class
