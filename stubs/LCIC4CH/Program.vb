@@ -38,7 +38,8 @@
 '
 ' Commands the code does not show:
 ' - "&" = status for get_i_LAWE_Flag_Main_LED. Reply "&<wheels> <weight code> <error> <LED>",
-'   four integers, e.g. "&4 0 0 1020". wheels = wheels of the current car; weight code = 1 when
+'   four integers, e.g. "&4 0 0 1020". wheels = wheels of the car being weighed (0 once it is
+'   finished: the finished car's wheels stay for "#n", "K" and "r"); weight code = 1 when
 '   the left weight is above its threshold + 2 when the right one is; error = last error (0, 93,
 '   95, 97, 99); LED = dynamic: 1000 idle, 1010 hunting before the first axle, 1020 hunting after
 '   it, 1110 car finished; static: 0 waiting for an axle, 5 axle on both scales (may be
@@ -391,7 +392,7 @@ Module Program
             Case "&"c
                 Dim led = StLed
                 If Not IsStatic() Then led = If(Hunting, If(Wheels.Count >= 2, 1020, 1010), If(CarDone, 1110, 1000))
-                Reply("&" & Wheels.Count & " " & WgtCode() & " " & LastErr & " " & led)
+                Reply("&" & If(CarOpen OrElse Hunting, Wheels.Count, 0) & " " & WgtCode() & " " & LastErr & " " & led)
             Case "K"c
                 Dim l As Double = SideSum("L", 0, Wheels.Count), r As Double = SideSum("R", 0, Wheels.Count), t As Double = l + r, spd As Double
                 For Each wh In Wheels

@@ -221,25 +221,48 @@ Public Class CarHunterTests
         Assert.Equal("IDLE", mMaster.LbLStatus.Text)
     End Sub
 
-    <Fact>
-    Public Sub Job4_a_car_in_static_mode_axle_by_axle()
-        Start_Program(False, "100000", "100000", "", "", "01000000")
+    ''' <summary>Static mode (input 7 on): each axle's A/D counts (left, right) on both scales, ACCEPT, scales empty again; the ID, STOP.</summary>
+    Private Sub Weigh_A_Static_Car(ByVal sID As String, ByVal ParamArray counts() As Integer)
+        Load("100000", "100000", "", "", "01000000")
         Assert.True(Wait(Function() CStr(M("sFlag_DynamicOrStatic_Mode")) = "(Static)"))
         Assert.Equal("ACCEPT", mMaster.btnStart.Text)
-        For a = 1 To 2
-            Load("" & (100000 + a * 10000), "" & (100000 + a * 9000), "", "", "01000000")
-            Assert.True(Wait(Function() mMaster.btnStart.Enabled AndAlso M("iFlag_Main_LED") = 5))
+        For a = 1 To counts.Length \ 2
+            Dim n As Integer = a
+            Load(CStr(counts(2 * a - 2)), CStr(counts(2 * a - 1)), "", "", "01000000")
+            Assert.True(Wait(Function() mMaster.btnStart.Enabled AndAlso M("iLastWgtCode") = 3))
             Click(mMaster.btnStart)
-            Assert.True(Wait(Function() Axles() = a))
+            Assert.True(Wait(Function() M("iFlag_Main_LED") = 75 AndAlso Axles() = n), "axle " & n & " accepted and read")
             Load("100000", "100000", "", "", "01000000")
             Assert.True(Wait(Function() M("iFlag_Main_LED") = 0 AndAlso mMaster.btnStop.Enabled))
         Next
-        mMaster.txtTruckID.Text = "ST-4"
+        mMaster.txtTruckID.Text = sID
         ClickStop()
         Assert.True(Wait(Function() Summary().Visible))
-        Assert.Equal({"      100 /  53 ", "       90 /  47 ", "      200 /  53 ", "      180 /  47 ", "      300 /  53 ", "      270 /  47 "},
-                     {Row("LbLAxleLeft2", 1), Row("LbLAxleRight", 1), Row("LbLAxleLeft2", 2), Row("LbLAxleRight", 2), Row("LbLAxleLeft2", 3), Row("LbLAxleRight", 3)})
-        Assert.Equal({"Car Summary (Static, 2-axle)", "570"}, {Summary().LbLTrSumName.Text, Summary().LbLTrSumWeight.Text.Trim})
+    End Sub
+
+    ''' <summary>The last car as shown: each row's number, left and right, then the summary's heading, ID, weight, left % and right %.</summary>
+    Private Function Shown() As String()
+        Dim s As New List(Of String)
+        For i = 1 To Axles()
+            s.Add(Row("LbLAxleSerNumLR", i).Trim & " " & Row("LbLAxleLeft2", i).Trim & " " & Row("LbLAxleRight", i).Trim)
+        Next
+        s.AddRange({Summary().LbLTrSumName.Text, Summary().LbLTrSumID.Text, Summary().LbLTrSumWeight.Text.Trim, Summary().LbLTrSumLeft.Text, Summary().LbLTrSumRight.Text})
+        Return s.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Job4_static_and_dynamic_cars_in_any_order_show_their_own_axles()
+        Start_Program(False, "100000", "100000")
+        Weigh_A_Static_Car("ST-1", 150000, 140000, 130000, 120000)
+        Assert.Equal({"1 500 /  56 400 /  44", "2 300 /  60 200 /  40", "Total 800 /  57 600 /  43", "Car Summary (Static, 2-axle)", "ST-1", "1400", "57", "43"}, Shown())
+        Weigh_A_Static_Car("ST-2", 125000, 135000)
+        Assert.Equal({"1 250 /  42 350 /  58", "Total 250 /  42 350 /  58", "Car Summary (Static, 1-axle)", "ST-2", "600", "42", "58"}, Shown())
+        Load("100000", "100000", "", "", "00000000")
+        Assert.True(Wait(Function() CStr(M("sFlag_DynamicOrStatic_Mode")) = "(Dynamic)" AndAlso Status() = 7))
+        Weigh_A_Simulated_Car("DY-3")
+        Assert.Equal({"1 500 /  50 500 /  50", "Total 500 /  50 500 /  50", "Car Summary (Dynamic, 1-axle)", "DY-3", "1000", "50", "50"}, Shown())
+        Weigh_A_Static_Car("ST-4", 140000, 110000, 120000, 130000, 110000, 120000)
+        Assert.Equal({"1 400 /  80 100 /  20", "2 200 /  40 300 /  60", "3 100 /  33 200 /  67", "Total 700 /  54 600 /  46", "Car Summary (Static, 3-axle)", "ST-4", "1300", "54", "46"}, Shown())
     End Sub
 
     <Fact>
