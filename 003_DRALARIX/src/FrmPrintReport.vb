@@ -34,6 +34,11 @@ Public Class FrmPrintReport
     Private Sub PrintPreview()
         Dim pp As PrintPreviewDialog
         pp = New PrintPreviewDialog
+        ' Mono's preview has a ToolBar whose print button (the first) prints nothing; it prints the
+        ' report here, to the printer rather than to the preview's own controller.
+        For Each c As Control In pp.Controls
+            If TypeOf c Is ToolBar Then AddHandler CType(c, ToolBar).ButtonClick, Sub(s, e) If e.Button Is CType(s, ToolBar).Buttons(0) Then pdoc.PrintController = New StandardPrintController : pdoc.Print()
+        Next
         Try
             pp.Document = pdoc
             pp.ShowDialog()

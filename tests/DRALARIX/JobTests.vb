@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Reflection
-Imports System.Drawing.Printing
 Imports Xunit
 Imports LORRALOR
 Imports DRALARIX
@@ -302,28 +301,41 @@ Public Class CarHunterTests
         Assert.Equal("REC-6", openPrintReports(CInt(report.Tag)))
         Assert.Contains("Car ID: REC-6", report.txtResults.Text)
         Assert.Contains("   1      500 /  50       500 /  50       1000", report.txtResults.Text)
-        ' The user prints from the preview: its print button (a stub in Mono's preview) prints the
-        ' document with the standard controller.
-        Dim bPreviewed As Boolean
+        ' The user prints from the preview: a mouse click (xdotool) on its print button, the first on its toolbar.
+        Dim sOld() As String = If(Directory.Exists(sPdf), Directory.GetFiles(sPdf, "*.pdf"), {})
+        Dim sNew As String = Nothing
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
                                Dim dlg As PrintPreviewDialog = Application.OpenForms.OfType(Of PrintPreviewDialog)().FirstOrDefault()
                                If dlg Is Nothing Then Exit Sub
                                t.Stop()
-                               bPreviewed = True
-                               dlg.Document.PrintController = New StandardPrintController
-                               dlg.Document.Print()
+                               Pump(700)
+                               Dim bar As ToolBar = dlg.Controls.OfType(Of ToolBar)().Single()
+                               Dim p As Point = bar.PointToScreen(bar.Buttons(0).Rectangle.Location + New Size(8, 8))
+                               Process.Start("xdotool", "mousemove " & p.X & " " & p.Y & " click 1").WaitForExit()
+                               Wait(Function()
+                                        sNew = If(Directory.Exists(sPdf), Directory.GetFiles(sPdf, "*.pdf").Except(sOld).FirstOrDefault(Function(f) PdfText(f).Contains("Car ID: REC-6")), Nothing)
+                                        Return sNew IsNot Nothing
+                                    End Function, 30000)
                                dlg.Close()
                            End Sub
         mTimers.Add(t)
         t.Start()
         Click(report.btnPrint)
-        Assert.True(bPreviewed)
-        Assert.True(Wait(Function() Directory.Exists(sPdf) AndAlso Directory.GetFiles(sPdf, "*.pdf").Length > iPdfs, 30000), "a PDF from the cups-pdf printer")
-        File.Delete(Directory.GetFiles(sPdf, "*.pdf").OrderBy(Function(f) File.GetLastWriteTime(f)).Last())
+        Assert.True(sNew IsNot Nothing, "a PDF of the report from the cups-pdf printer")
+        Assert.Contains("Total weight: 1000 kg", PdfText(sNew))
+        Assert.Contains("500 / 50", PdfText(sNew))
+        File.Delete(sNew)
         Click(report.btnCloseReport)
         Assert.Equal("", openPrintReports(0))
     End Sub
+
+    Private Shared Function PdfText(ByVal sFile As String) As String
+        Dim info As New ProcessStartInfo("pdftotext", """" & sFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Using p As Process = Process.Start(info)
+            Return p.StandardOutput.ReadToEnd()
+        End Using
+    End Function
 
     <Fact>
     Public Sub Job7_the_switches_set_the_controller_outputs()
