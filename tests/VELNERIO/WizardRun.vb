@@ -153,6 +153,8 @@ Public MustInherit Class WizardRun
 
     ''' <summary>The user clicks into the wizard's window (where nothing there has the focus) and presses Ctrl and the key of k (a letter or digit).</summary>
     Protected Sub Key(ByVal k As Keys)
+        ' Keys go to the active window: a message box just closed may still be it for a moment.
+        If Form.ActiveForm IsNot m Then m.Activate() : Until(Function() Form.ActiveForm Is m, 3000)
         If Not m.ContainsFocus Then m.Focus()
         SendKeys.SendWait("^" & LCase(ChrW(k And Keys.KeyCode)))
     End Sub
