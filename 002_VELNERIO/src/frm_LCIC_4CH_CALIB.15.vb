@@ -397,7 +397,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
         App_To_ErrorLogFile("End_Application " & Now.ToShortDateString & "  " & Now.ToShortTimeString, 0)
     End Sub
 
-    Friend Function AddressScan(ByVal NewAddress As Integer) As String
+    Public Function AddressScan(ByVal NewAddress As Integer) As String
         Dim iAddressDelay_ms, iStartTick, iAddress As Integer
         Dim bAnswer_Flag As Boolean
         Dim iReadLen, iReadRetry As Integer

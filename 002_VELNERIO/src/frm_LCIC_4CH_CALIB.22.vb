@@ -26,10 +26,11 @@ CheckAgain:
                 m_CommPort.ClearInputBuffer()
                 ' RS-232 and plain USB ports reach the board directly; other ports first select its
                 ' RS-485 address.
-                If sShortPortName.IndexOf("SCI port COM") < 0 Then
+                If Not sShortPortName.StartsWith("SCI port COM") Then
                     If sShortPortName.IndexOf("USB") >= 0 AndAlso sShortPortName.IndexOf("USB2SCI") < 0 Then
                         iFirstRS485Address = 0
                     ElseIf Not (SerialPortAddr0_FLag AndAlso iFirstRS485Address = 0) Then
+                        If F_SEL_RS485Address Is Nothing Then F_SEL_PRT.Scan_RS_485_Address()
                         If ActivateNewAddress_New(iFirstRS485Address) <= 0 Then
                             iRetry += 1
                             If iRetry <= 4 Then GoTo CheckAgain

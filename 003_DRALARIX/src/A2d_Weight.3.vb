@@ -383,7 +383,7 @@ CheckErrSsfe:
                 m_CommPort.ClearInputBuffer()
                 'Checked RS485 address for sc9 503 and other new cards
 
-                If sShortPortName.IndexOf("SCI port COM") >= 0 Then      'RS232 or RS485 without address
+                If sShortPortName.StartsWith("SCI port COM") Then      'RS232 or RS485 without address
                     GoTo Read_A_Port_New
                 Else
                     If sShortPortName.IndexOf("USB") >= 0 Then

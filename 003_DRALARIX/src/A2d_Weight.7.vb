@@ -92,7 +92,7 @@ Partial Public Class A2d_Weight
         End Try
 
     End Sub
-    Friend Function AddressScan(ByVal NewAddress As Integer) As String
+    Public Function AddressScan(ByVal NewAddress As Integer) As String
         Dim sResp As String
         Dim sResp1 As String
         Dim i As Integer

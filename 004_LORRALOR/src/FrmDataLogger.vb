@@ -83,6 +83,11 @@ Public Class FrmDataLogger
             Add_to_LogFile("Is_LCIC_Port(" & port & "): " & ex.Message)
             Return False
         End Try
+        ' An RS-485 adapter port reaches the board of the address chosen after the scan.
+        If sShortPortName.IndexOf("USB2SCI") >= 0 Then
+            If F_SEL_RS485Address Is Nothing Then F_SEL_PRT.Scan_RS_485_Address()
+            If ActivateNewAddress_New(iFirstRS485Address) <= 0 Then Return False
+        End If
         For iTry = 1 To 3
             Try
                 m_CommPort.ClearInputBuffer()
@@ -123,6 +128,36 @@ Public Class FrmDataLogger
     Public Function ClosePort(ByVal port As Integer) As Boolean
         m_CommPort.Close()
         Return True
+    End Function
+
+    ''' <summary>
+    ''' The port dialog's RS-485 scan: ":999" CR, then the replies of 500 ms. "RS232adr0" when one
+    ''' board answers on a direct link ("00 OK"), the boards' "*&lt;address&gt;" CR list (shown in
+    ''' the address window), "UserStoppedAddScan" after Stop, otherwise "".
+    ''' </summary>
+    Public Function AddressScan(ByVal NewAddress As Integer) As String
+        Dim sReply As String
+        Try
+            m_CommPort.Close()
+            m_CommPort.Open(m_LCICPort, iBaudRateCur, 8, COMport_DirectUSB.DataParity.Parity_None, COMport_DirectUSB.DataStopBit.StopBit_1, 4096)
+            m_CommPort.WriteCOM(":999" & vbCr)
+            Delay(500)
+            sReply = m_CommPort.InputStreamString.Substring(0, m_CommPort.ReadCOM(500))
+        Catch ex As Exception
+            sReply = ""
+        End Try
+        If Flag_UserStoppedAddressScanning Then
+            Flag_UserStoppedAddressScanning = False
+            Return "UserStoppedAddScan"
+        End If
+        If sReply.IndexOf("00 OK") >= 0 Then
+            SerialPortAddr0_FLag = True
+            iFirstRS485Address = 0
+            Return "RS232adr0"
+        End If
+        If sReply.IndexOf("*") < 0 Then Return ""
+        F_SEL_RS485Address.AddressesScanning(sReply)
+        Return sReply
     End Function
 
     ''' <summary>

@@ -1173,7 +1173,8 @@ next_iteration6:
                     Exit For
                 End If
                 iScanStart = GetTickCount()
-                sScan = "RS232adr0"
+                ' The running program's own scan (003 and 005 give Nothing where no board answered).
+                sScan = Master_M_Form.AddressScan(iTry) & ""
                 If sScan = "UserStoppedAddScan" Then
                     Return 4
                 End If

@@ -202,7 +202,7 @@ Partial Public Class FrmTORLATOS
         End Try
     End Sub
 
-    Friend Function AddressScan(ByVal NewAddress As Integer) As String
+    Public Function AddressScan(ByVal NewAddress As Integer) As String
         Dim iSelectedAddress As Integer = 0
         Dim j As Integer
         Dim Flag_LCIC_WIM_FirstResponse As Boolean

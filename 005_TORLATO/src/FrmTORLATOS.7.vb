@@ -63,7 +63,7 @@ ReturnFromGoTo:
                 ' "SCI port COM" and plain USB ports go straight to the version request. USB2SCI
                 ' always activates an RS-485 address. Other ports skip activation only when
                 ' SerialPortAddr0_FLag is set and the address is 0.
-                If sShortPortName.IndexOf("SCI port COM") >= 0 Then
+                If sShortPortName.StartsWith("SCI port COM") Then
                     GoTo SendVcommand
                 ElseIf sShortPortName.IndexOf("USB") >= 0 Then
                     If sShortPortName.IndexOf("USB2SCI") >= 0 Then

@@ -49,8 +49,7 @@ Partial Public Class FrmTORLATOS
         Menu = MainMenu
         ctmShowSimulatorForm = New MenuItem("Simulator...")
         ContextMenuGrParam = New ContextMenu(New MenuItem() {ctmShowSimulatorForm})
-        CMenuItem1 = New MenuItem("RS485->1")
-        ContextMenuSelectAddress = New ContextMenu(New MenuItem() {CMenuItem1})
+        ContextMenuSelectAddress = New ContextMenu()
         ContextMenu = ContextMenuSelectAddress
         CM_Lang = New MenuItem("ENGLISH")
         CMLang = New ContextMenu(New MenuItem() {CM_Lang})

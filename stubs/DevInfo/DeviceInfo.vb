@@ -1,6 +1,7 @@
 ' Stand-in for the Windows device-setup wrapper (DevInfo.DeviceInfo), written for this project.
 ' It lists the serial ports of this machine: the COM<n> entries (files or links, e.g. socat pty
-' links) in the current folder, as Windows' Device Manager would name them.
+' links) in the current folder, as Windows' Device Manager would name them; a COM<n> link to a link
+' named ADAM-4561... (e.g. COM3 -> ADAM-4561 -> /dev/pts/5) is that RS-485 adapter.
 Option Strict Off
 Option Explicit On
 
@@ -31,7 +32,10 @@ Namespace DevInfo
                 Dim iPort As Integer = ports.Keys(CInt(DeviceIndex))
                 Dim sTarget As String = LinkTarget(ports.Values(CInt(DeviceIndex)))
                 DeviceName.Length = 0
-                If sTarget.StartsWith("/dev/pts/") OrElse sTarget.StartsWith("/dev/ttyUSB") OrElse sTarget.StartsWith("/dev/ttyACM") Then
+                If LinkTarget(ports.Values(CInt(DeviceIndex)), 1).Contains("ADAM-4561") Then
+                    ' A link through a name of the RS-485 adapter, e.g. COM3 -> ADAM-4561 -> /dev/pts/5.
+                    DeviceName.Append("ADAM-4561/4562 USB TO serial Comm Port (COM" & iPort & ")")
+                ElseIf sTarget.StartsWith("/dev/pts/") OrElse sTarget.StartsWith("/dev/ttyUSB") OrElse sTarget.StartsWith("/dev/ttyACM") Then
                     DeviceName.Append("USB Serial Port (COM" & iPort & ")")
                 Else
                     DeviceName.Append("Communications Port (COM" & iPort & ")")
@@ -43,12 +47,12 @@ Namespace DevInfo
         End Function
 
         ''' <summary>
-        ''' Follows a chain of symbolic links to the file it ends at.
+        ''' Follows a chain of symbolic links to the file it ends at (or iHops links on).
         ''' </summary>
-        Private Shared Function LinkTarget(ByVal sPath As String) As String
+        Private Shared Function LinkTarget(ByVal sPath As String, Optional ByVal iHops As Integer = 20) As String
             sPath = Path.GetFullPath(sPath)
             Dim buf(4095) As Byte
-            For i As Integer = 1 To 20
+            For i As Integer = 1 To iHops
                 Dim n As Integer = readlink(sPath, buf, buf.Length)
                 If n <= 0 Then Exit For
                 sPath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(sPath), Encoding.UTF8.GetString(buf, 0, n)))

@@ -43,9 +43,17 @@
 '   95, 97, 99); LED = dynamic: 1000 idle, 1010 hunting before the first axle, 1020 hunting after
 '   it, 1110 car finished; static: 0 waiting for an axle, 5 axle on both scales (may be
 '   accepted), 75 axle accepted (remove it), 110 car finished.
-' - ":<n>" CR = select RS-485 address n (ActivateNewAddress_New). Reply "<address, 2 digits> OK"
-'   when n is the card's address (register 301), n = 999 (all), or the card's address is 0
-'   (direct link); otherwise no reply. "::" (scan) -> "00 OK" at address 0, else "*<address>".
+' - RS-485 (AddressScan, ActivateNewAddress_New). A card's address is register 301, 0 = a direct
+'   link. The scan probes ":999" CR and "::" both get the scan reply: "00 OK" from a card at address
+'   0 (AddressScan: a single board on a direct link, "RS232adr0"), otherwise "*<address>" CR from
+'   every card on the bus, in address order (AddressScan hands them to the address window).
+'   ":<n>" CR selects card n: it answers "<n, 2 digits> OK" (ActivateNewAddress_New: "OK" = 1) and
+'   takes all further commands; no card n: no reply (0, no response), the card in use stays.
+'   A card at address 0 answers any ":<n>".
+'   --bus 3,5,7 plays a bus of cards at these addresses on the one link, each with its own
+'   registers and its own load file, the --load name with "_<address>" before the extension
+'   (LCIC4CH_load_3.txt); a card is on the bus while its load file exists (delete it to take the
+'   card off, write it to put it back). No card answers anything before one is selected.
 ' - "P" = board lock password (Get_PARAM_LOCK_PW_From_board). Reply "P=<word>", "P=_____" when
 '   no password is set (--password).
 ' - Read_Filters: the filter of channel ch is register ch*1000+23, read with "R<ch>023".
@@ -72,6 +80,8 @@ Module Program
 
     Dim CardType As Integer = 3, VersionNo As String = "", LoadFile As String = "LCIC4CH_load.txt", PassWord As String = "_____"
     Dim Regs As New Dictionary(Of Integer, Single)
+    ' The bus (--bus): each card's registers and load file by its first address; the selected card's are Regs and LoadFile.
+    Dim BusRegs As New SortedList(Of Integer, Dictionary(Of Integer, Single)), BusLoad As New Dictionary(Of Integer, String), Bus As String = ""
     Dim InBytes As New BlockingCollection(Of Integer)
     Dim Held As Integer = -3, AtEnd As Boolean
     Dim Out As Stream
@@ -90,6 +100,7 @@ Module Program
                 Case "--version" : VersionNo = args(i + 1)
                 Case "--load" : LoadFile = args(i + 1)
                 Case "--password" : PassWord = args(i + 1)
+                Case "--bus" : Bus = args(i + 1)
             End Select
         Next
         If VersionNo = "" Then VersionNo = Versions(CardType)
@@ -103,6 +114,12 @@ Module Program
             Regs(ch * 1000 + 24) = Pack3("Ch" & ch)
         Next
         Regs(966) = Pack3("SIM") : Regs(967) = Pack3("001") : Regs(1066) = Regs(966) : Regs(1067) = Regs(967)
+        For Each a In Bus.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+            BusRegs(CInt(a)) = New Dictionary(Of Integer, Single)(Regs)
+            BusRegs(CInt(a))(301) = CInt(a)
+            BusLoad(CInt(a)) = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(LoadFile)), Path.GetFileNameWithoutExtension(LoadFile) & "_" & a & Path.GetExtension(LoadFile))
+        Next
+        If BusRegs.Count > 0 Then Regs = Nothing
         Out = Console.OpenStandardOutput()
         Dim reader As New Thread(AddressOf ReadInput) With {.IsBackground = True}
         reader.Start()
@@ -123,6 +140,7 @@ Module Program
                 Continue Do
             End If
             If c = vbCr Then Continue Do
+            If c <> ":"c AndAlso (Regs Is Nothing OrElse Not OnBus(Regs)) Then Continue Do   ' no card selected, or it left the bus
             Dim stray = afterRead
             afterRead = False
             Select Case c
@@ -142,11 +160,16 @@ Module Program
                 Case ":"c
                     Dim nb = NextByte(-1)
                     If nb < 0 Then Exit Do
-                    Dim adr As Integer = CInt(Reg(301)), n As Integer
-                    If nb = AscW(":"c) Then
-                        Reply(If(adr = 0, "00 OK", "*" & adr))
-                    ElseIf Integer.TryParse(If(nb = 13, "", ChrW(nb) & ReadLine()), n) AndAlso (n = 999 OrElse n = adr OrElse adr = 0) Then
-                        Reply(adr.ToString("00") & " OK")
+                    Dim cards = If(BusRegs.Count > 0, BusRegs.Values.Where(AddressOf OnBus).OrderBy(Function(r) r(301)).ToList(), New List(Of Dictionary(Of Integer, Single)) From {Regs})
+                    Dim n As Integer, sel = cards.FirstOrDefault(Function(r) r(301) = 0), t = If(nb = AscW(":"c) OrElse nb = 13, "", ChrW(nb) & ReadLine())
+                    If nb = AscW(":"c) OrElse t = "999" Then
+                        If sel IsNot Nothing Then Reply("00 OK") Else Reply(String.Concat(cards.Select(Function(r) "*" & r(301) & vbCr)), "")
+                    ElseIf Integer.TryParse(t, n) Then
+                        If sel Is Nothing Then sel = cards.FirstOrDefault(Function(r) r(301) = n)
+                        If sel IsNot Nothing Then
+                            Regs = sel : LoadFile = If(BusRegs.Count > 0, BusLoad(BusRegs.Keys(BusRegs.IndexOfValue(sel))), LoadFile)
+                            Reply(n.ToString("00") & " OK")
+                        End If
                     End If
                 Case Else
                     If stray AndAlso "0123456789-.".IndexOf(c) >= 0 Then
@@ -206,6 +229,11 @@ Module Program
         Out.Write(bytes, 0, bytes.Length)
         Out.Flush()
     End Sub
+
+    ''' <summary>True for the one card, or a card of the bus whose load file exists.</summary>
+    Function OnBus(r As Dictionary(Of Integer, Single)) As Boolean
+        Return BusRegs.Count = 0 OrElse File.Exists(BusLoad(BusRegs.Keys(BusRegs.IndexOfValue(r))))
+    End Function
 
     Function Reg(n As Integer) As Double
         Dim v As Single
