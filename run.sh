@@ -12,6 +12,6 @@ if [[ " ${*:3} " =~ " --bus "([0-9,]+) ]]; then
   link=ADAM-4561; ln -s $link COM3
   for a in ${BASH_REMATCH[1]//,/ }; do [ -e LCIC4CH_load_$a.txt ] || echo $((100000 + 1000 * a)) >LCIC4CH_load_$a.txt; done
 fi
-socat pty,raw,echo=0,ignoreeof,link=$link EXEC:"mono $root/stubs/LCIC4CH/bin/Debug/net48/LCIC4CH.exe --type ${2:-3} ${*:3}" &
+socat pty,raw,echo=0,ignoreeof,link=$link EXEC:"mono $root/stubs/LCIC4CH/bin/Debug/net48/LCIC4CH.exe --type ${2:-3} $(echo ${*:3} | sed 's/,/\\,/g')" &
 trap 'kill $!' EXIT
 MONO_IOMAP=all mono "${part#*_}.exe"

@@ -13,7 +13,6 @@ Namespace My
             Master_M_Form = New Global.DRALARIX.A2d_Weight
             zast = New Global.LORRALOR.frmWelcome
             F_SEL_PRT = New Global.LORRALOR.frmInitLCICPort
-            F_SEL_RS485Address = New Global.LORRALOR.FrmRS485Address
             Me.MainForm = Master_M_Form
         End Sub
 

@@ -23,7 +23,6 @@ Namespace My
             zast = New frmWelcome
             Frm_StaticMode = New FrmStaticMode
             F_SEL_PRT = New frmInitLCICPort
-            LORRALOR.GlobalConsts.F_SEL_RS485Address = New FrmRS485Address
             Me.MainForm = Master_M_Form
         End Sub
 
