@@ -8,9 +8,9 @@ part=$1
 cd "$root/$part/src/bin/Debug/net48"
 link=COM3; rm -f COM3
 if [[ " ${*:3} " =~ " --bus "([0-9,]+) ]]; then
-  # A bus of cards behind an RS-485 adapter port: COM3 -> ADAM-4561 -> the pty; card a weighs a*10 kg.
+  # A bus of cards behind an RS-485 adapter port: COM3 -> ADAM-4561 -> the pty; card a weighs a kg.
   link=ADAM-4561; ln -s $link COM3
-  for a in ${BASH_REMATCH[1]//,/ }; do [ -e LCIC4CH_load_$a.txt ] || echo $((100000 + 1000 * a)) >LCIC4CH_load_$a.txt; done
+  for a in ${BASH_REMATCH[1]//,/ }; do [ -e LCIC4CH_load_$a.txt ] || echo $((100000 + 100 * a)) >LCIC4CH_load_$a.txt; done
 fi
 socat pty,raw,echo=0,ignoreeof,link=$link EXEC:"mono $root/stubs/LCIC4CH/bin/Debug/net48/LCIC4CH.exe --type ${2:-3} $(echo ${*:3} | sed 's/,/\\,/g')" &
 trap 'kill $!' EXIT

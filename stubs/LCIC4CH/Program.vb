@@ -51,7 +51,7 @@
 '   takes all further commands; no card n: no reply (0, no response), the card in use stays.
 '   A card at address 0 answers any ":<n>".
 '   --bus 3,5,7 plays a bus of cards at these addresses on the one link, each with its own
-'   registers and its own load file, the --load name with "_<address>" before the extension
+'   registers, weighing mode and load file, the --load name with "_<address>" before the extension
 '   (LCIC4CH_load_3.txt); a card is on the bus while its load file exists (delete it to take the
 '   card off, write it to put it back). No card answers anything before one is selected.
 ' - "P" = board lock password (Get_PARAM_LOCK_PW_From_board). Reply "P=<word>", "P=_____" when
@@ -82,6 +82,7 @@ Module Program
     Dim Regs As New Dictionary(Of Integer, Single)
     ' The bus (--bus): each card's registers and load file by its first address; the selected card's are Regs and LoadFile.
     Dim BusRegs As New SortedList(Of Integer, Dictionary(Of Integer, Single)), BusLoad As New Dictionary(Of Integer, String), Bus As String = ""
+    Dim CardMode As New Dictionary(Of Dictionary(Of Integer, Single), String)   ' the weighing mode of each card of the bus
     Dim InBytes As New BlockingCollection(Of Integer)
     Dim Held As Integer = -3, AtEnd As Boolean
     Dim Out As Stream
@@ -167,6 +168,8 @@ Module Program
                     ElseIf Integer.TryParse(t, n) Then
                         If sel Is Nothing Then sel = cards.FirstOrDefault(Function(r) r(301) = n)
                         If sel IsNot Nothing Then
+                            If Regs IsNot Nothing Then CardMode(Regs) = Mode
+                            Mode = If(CardMode.ContainsKey(sel), CardMode(sel), "") : Hunting = Hunting And sel Is Regs
                             Regs = sel : LoadFile = If(BusRegs.Count > 0, BusLoad(BusRegs.Keys(BusRegs.IndexOfValue(sel))), LoadFile)
                             Reply(n.ToString("00") & " OK")
                         End If
