@@ -93,6 +93,7 @@ Public Class PortDialogTests
             Assert.Equal(3, master.m_LCICPort)
             Assert.StartsWith("LCIC-4CH-V3.", master.sCard_version)
             Assert.True(F_SEL_PRT.IsDisposed)
+            Assert.Null(F_SEL_RS485Address)   ' a USB port: no address scan
         End Using
         ' Job 2: the port is remembered
         Assert.Equal({"LastPortsConfigLCIC-WIM", "USB Serial Port (COM3)", "EndLastPortsNumberConfig", "RS485StartBaudrate:115200"}, File.ReadAllLines(cSaved))
@@ -204,19 +205,37 @@ Public Class PortDialogTests
     End Sub
 
     <Fact>
-    Public Sub Job6_the_address_dialog_takes_a_scan_list_and_the_main_window_menu_follows()
-        F_SEL_RS485Address = New FrmRS485Address
-        F_SEL_RS485Address.AddressesScanning("*3" & vbCr & "*7" & vbCr)
-        Assert.Equal(3, iFirstRS485Address)
-        Assert.Equal(2, F_SEL_RS485Address.Do_ChkLstbxRS485AddressAuto())
-        Assert.Equal(ColChecked_And_Detected, F_SEL_RS485Address.chkAddressList(7).BackColor)
-        Dim master As FrmDataLogger = NewProgram()
-        master.CreateItemsForConMenu()
-        Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled)
-        Assert.True(master.MenuItem64(6).Enabled)
-        Assert.Null(master.MenuItem64(0))
-        F_SEL_RS485Address.btnStop__Click()
-        Assert.True(Flag_UserStoppedAddressScanning And Not F_SEL_RS485Address.btnStop.Enabled)
+    Public Sub Job6_the_scan_lists_the_cards_of_an_RS485_bus_and_Continue_takes_the_first()
+        Using link As New ControllerLink(3, "--bus", "3,7"), user As Timer = ControllerLink.Address_Window_User()
+            SaveConfig(link.PortName, 115200)
+            Dim master As FrmDataLogger = NewProgram()
+            master.Show()
+            Assert.Equal({"3", "7"}, F_SEL_RS485Address.LstbxRS485AddressAuto.Items.Cast(Of String)().ToArray())
+            Assert.Equal("USB2SCI port COM3", F_SEL_RS485Address.LbLRS485Port.Text)
+            Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled And master.MenuItem64(6).Enabled)
+            Dim limit As Date = Now.AddSeconds(5)
+            While master.LBLCurWgt.Text <> "3" AndAlso Now < limit
+                Delay(50)
+            End While
+            Assert.Equal("3", master.LBLCurWgt.Text)   ' card 3 weighs 3 kg
+        End Using
+    End Sub
+
+    ''' <summary>The scan's way out: no address answers ("Yes" = another port), or the user's Stop; the user then takes a USB port.</summary>
+    <Theory, InlineData("none"), InlineData("stop")>
+    Public Sub Job6_no_address_found_or_Stop_leads_to_another_port(ByVal how As String)
+        Using bus As New ControllerLink(3, "--bus", "3"), usb As New ControllerLink(4)
+            If how = "none" Then File.Delete(bus.CardFile(3))
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub() If F_SEL_RS485Address IsNot Nothing AndAlso F_SEL_RS485Address.Visible AndAlso how = "stop" Then F_SEL_RS485Address.btnStop.PerformClick()
+            mTimers.Add(t)
+            t.Start()
+            SaveConfig(bus.PortName, 115200)
+            OnDialog(Sub() ClickRow("USB Serial Port (COM4)"))
+            Dim sAsked As String = TorlatoJobTests.Answer("Yes", Sub() NewProgram().Show())
+            Assert.Equal(If(how = "none", "No Address found", ""), sAsked.Split(ChrW(13))(0))
+            Assert.Equal(4, Master_M_Form.m_LCICPort)
+        End Using
     End Sub
 
     ''' <summary>Ending ends the process, so a second test run does it and this one watches.</summary>
