@@ -46,9 +46,10 @@ Public Class TorlatoJobTests
             mLink = New ControllerLink(3, "--type", CStr(iType))
             mLink.SetLoad(105000, 103000)
         End If
-        PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
+        PortDialogTests.SaveConfig(mLink.PortName, 115200)
         File.WriteAllText("..\UseSerialPortOnly.txt", "UseSerialPortOnly")
         L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.iFirstRS485Address = 999 : L.Caption_defined_Flag = False
+        L.F_SEL_RS485Address = Nothing
         Dim app As Object = Activator.CreateInstance(GetType(FrmTORLATOS).Assembly.GetType("TORLATO.My.MyApplication"), True)
         app.GetType().GetMethod("OnCreateMainForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(app, Nothing)
         User_Picks_Channel(chan)
@@ -152,6 +153,7 @@ Public Class TorlatoJobTests
         Assert.Equal("Channel#1", m.LbLChannel.Text)
         Assert.False(m.btnSaveToBoard.Enabled)
         Assert.True(L.F_SEL_PRT.IsDisposed)
+        Assert.Null(F_SEL_RS485Address)   ' a USB port: no address scan
     End Sub
 
     <Fact>
@@ -337,18 +339,28 @@ Public Class TorlatoJobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_the_right_click_menu_switches_the_RS485_address()
-        Dim m As FrmTORLATOS = Start_Program(3)
-        ' The address scan found boards 3 and 7; board 3 is in use (the stand-in answers any address).
-        L.iFirstRS485Address = 3
-        F_SEL_RS485Address.AddressesScanning("*3" & vbCr & "*7" & vbCr)
-        m.CreateItemsForConMenu()
-        Assert.Same(m.ContextMenuSelectAddress, m.ContextMenu)
+    Public Sub Job7_the_scan_finds_the_cards_and_the_right_click_menu_switches_between_them()
+        mLink = New ControllerLink(3, "--bus", "3,5,7")
+        Dim m As FrmTORLATOS
+        Using user As Timer = ControllerLink.Address_Window_User()
+            m = Start_Program(3)
+        End Using
+        Assert.Equal({"3", "5", "7"}, F_SEL_RS485Address.LstbxRS485AddressAuto.Items.Cast(Of String)().ToArray())
+        Assert.Equal({"RS485->3", "RS485->5", "RS485->7"}, m.ContextMenuSelectAddress.MenuItems.Cast(Of MenuItem)().Select(Function(i) i.Text).ToArray())
         Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(2).Enabled)
+        Assert.True(Until(Function() m.DLED_WGT.Text.Trim() = "3"))   ' card a weighs a kg
         m.MenuItem64(6).PerformClick()
-        Assert.Equal(7, L.iFirstRS485Address)
         Assert.True(m.MenuItem64(6).Checked And m.MenuItem64(2).Enabled)
         Assert.EndsWith("7)", m.GrCurWeight.Text)
+        Assert.True(Until(Function() m.DLED_WGT.Text.Trim() = "7"))
+        m.MenuItem64(2).PerformClick()
+        Assert.True(Until(Function() m.DLED_WGT.Text.Trim() = "3"))
+        ' Card 5 leaves the bus: picking it names it, and card 3 stays in use.
+        File.Delete(mLink.CardFile(5))
+        Assert.StartsWith("No response from address 5", Answer("OK", Sub() m.MenuItem64(4).PerformClick()))
+        Assert.Equal(3, L.iFirstRS485Address)
+        Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(4).Checked)
+        Assert.EndsWith("3)", m.GrCurWeight.Text)
     End Sub
 
     <Fact>
