@@ -53,14 +53,14 @@ Public Class CarHunterTests
 
     ''' <summary>The start as OnCreateMainForm makes it, on the remembered port unless asked.</summary>
     Private Sub Start_Program(ByVal bDialog As Boolean, ByVal ParamArray loadLines() As String)
-        mLink = New ControllerLink(3)
+        If mLink Is Nothing Then mLink = New ControllerLink(3)
         Load(loadLines)
-        If Not bDialog Then PortDialogTests.SaveConfig("USB Serial Port (COM3)", 115200)
+        If Not bDialog Then PortDialogTests.SaveConfig(mLink.PortName, 115200)
         mMaster = New A2d_Weight
         Master_M_Form = mMaster
         zast = New frmWelcome
         LORRALOR.GlobalConsts.F_SEL_PRT = New frmInitLCICPort
-        F_SEL_RS485Address = New FrmRS485Address
+        F_SEL_RS485Address = Nothing
         mMaster.Show()
         Assert.True(Wait(Function() CStr(M("sFlag_DynamicOrStatic_Mode")) = "(Static)" OrElse (Status() = 7 AndAlso mMaster.btnStart.Enabled)), "idle in the weighing mode")
     End Sub
@@ -169,6 +169,7 @@ Public Class CarHunterTests
         Start_Program(True, "101500", "101000")
         Assert.Equal("LCIC-4CH-CAR-HUNTER-V1.06, Controller-Version V3.128", mMaster.Text)
         Assert.Equal("USB port COM3", mMaster.LbLShortPortName.Text)
+        Assert.Null(F_SEL_RS485Address)   ' a USB port: no address scan
         Assert.Equal({"Left Scale", "Right Scale"}, {CType(M("GrScaleLR"), Object())(1).Text, CType(M("GrScaleLR"), Object())(2).Text})
         Assert.True(Wait(Function() Row("DLedCurWgtLR", 1) = " 15" AndAlso Row("DLedCurWgtLR", 2) = " 10"))
         Assert.Equal("kg", mMaster.Cbx_Unit.Text)
@@ -351,27 +352,27 @@ Public Class CarHunterTests
     End Sub
 
     <Fact>
-    Public Sub Job10_another_RS485_address_from_the_right_click_menu()
-        Start_Program(False, "100000", "100000")
-        ' What the port dialog does after a scan that found the controllers at 3 and 7.
-        F_SEL_RS485Address.AddressesScanning("*3" & vbCr & "*7" & vbCr)
-        mMaster.CreateItemsForConMenu()
-        Assert.Same(mMaster.ContextMenuSelectAddress, mMaster.ContextMenu)
+    Public Sub Job10_the_scan_finds_the_cards_and_the_right_click_menu_switches_between_them()
+        mLink = New ControllerLink(3, "--bus", "3,7")
+        mTimers.Add(ControllerLink.Address_Window_User())
+        Start_Program(False)
+        Assert.Equal({"3", "7"}, F_SEL_RS485Address.LstbxRS485AddressAuto.Items.Cast(Of String)().ToArray())
         Dim items() As MenuItem = mMaster.ContextMenu.MenuItems.Cast(Of MenuItem)().ToArray()
         Assert.Equal({"RS485->3", "RS485->7"}, items.Select(Function(i) i.Text).ToArray())
         Assert.True(items(0).Checked And Not items(0).Enabled)
-        Answer("Yes")
+        Assert.True(Wait(Function() Row("DLedCurWgtLR", 1).Trim() = "3"))   ' card a weighs a kg
         items(1).PerformClick()
-        Assert.StartsWith("The controller is in Wim-mode.", mBoxText)
-        Assert.Equal(7, iFirstRS485Address)
         Assert.Equal("Current Reading (RS485 address = 7)", mMaster.GrCurrentReading.Text)
         Assert.True(items(1).Checked And items(0).Enabled)
-        ' The controller at the new address is put back into the weighing mode and weighs.
-        Assert.True(Wait(Function() Status() = 7))
-        Click(mMaster.btnStart)
-        Assert.True(Wait(Function() Status() = 15))
-        Key(Keys.S)
-        Assert.True(Wait(Function() Axles() = 1))
+        ' The controller at the new address is put into the weighing mode and weighs.
+        Assert.True(Wait(Function() Status() = 7 And Row("DLedCurWgtLR", 1).Trim() = "7"))
+        ' Card 3 leaves the bus: picking it names it, and card 7 stays in use.
+        File.Delete(mLink.CardFile(3))
+        Answer("OK")
+        items(0).PerformClick()
+        Assert.StartsWith("No response from address 3", mBoxText)
+        Assert.Equal(7, iFirstRS485Address)
+        Assert.True(items(1).Checked And Not items(0).Checked)
     End Sub
 
     <Fact>
