@@ -33,6 +33,7 @@ Public Class VelnerioJobTests
         Until(Function() False, 1000)
         Assert.Equal("Current reading (Channel#1)", m.GrCurrentReading.Text)
         Assert.True(L.F_SEL_PRT.IsDisposed)
+        Assert.Null(L.F_SEL_RS485Address)   ' a USB port: no address scan
         Assert.False(V.zast2.Visible)
     End Sub
 

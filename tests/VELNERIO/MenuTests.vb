@@ -73,31 +73,26 @@ Public Class VelnerioMenuTests
     End Sub
 
     <Fact>
-    Public Sub Job4_the_right_click_menu_switches_the_RS485_address_and_names_one_that_does_not_answer()
-        Start_Program()
-        ' The address scan of the port dialog found boards 3, 7 and 9; board 3 is in use.
-        L.F_SEL_RS485Address = New LORRALOR.FrmRS485Address
-        L.iFirstRS485Address = 3
-        L.F_SEL_RS485Address.AddressesScanning("*3" & vbCr & "*7" & vbCr & "*9" & vbCr)
-        m.CreateItemsForConMenu()
-        Assert.Same(m.ContextMenuSelectAddress, m.ContextMenu)
-        Assert.Equal({"RS485->3", "RS485->7", "RS485->9"}, m.ContextMenuSelectAddress.MenuItems.Cast(Of MenuItem)().Select(Function(i) i.Text).ToArray())
+    Public Sub Job4_the_scan_finds_the_cards_and_the_right_click_menu_switches_between_them()
+        Using user As Timer = ControllerLink.Address_Window_User()
+            Start_Program("--bus", "3,7")
+        End Using
+        Assert.Equal({"3", "7"}, L.F_SEL_RS485Address.LstbxRS485AddressAuto.Items.Cast(Of String)().ToArray())
+        Assert.Equal({"RS485->3", "RS485->7"}, m.ContextMenuSelectAddress.MenuItems.Cast(Of MenuItem)().Select(Function(i) i.Text).ToArray())
         Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(2).Enabled)
-        ' The stand-in's card now answers address 7 only.
-        m.TimerMainLoop.Enabled = False
-        Invoke("Write_LCIC_WIM_6", "W301" & vbCr & "7" & vbCr, "301", m.LBLWork, "0", "", m.ProgressBar1)
-        m.MenuItem64(8).PerformClick()
-        Assert.Equal({"No response from RS485 address 9." & vbCrLf & "Please select another address."}, mBoxes.ToArray())
-        Assert.Equal(3, L.iFirstRS485Address)
-        Assert.True(m.MenuItem64(2).Checked And Not m.MenuItem64(8).Checked)
+        Assert.True(Until(Function() Weight() = "3"))   ' card a weighs a kg
         m.MenuItem64(6).PerformClick()
         Assert.Equal(7, L.iFirstRS485Address)
         Assert.True(m.MenuItem64(6).Checked And Not m.MenuItem64(6).Enabled And m.MenuItem64(2).Enabled And Not m.MenuItem64(2).Checked)
         Assert.EndsWith("(RS485 address = 7)", m.GrCurrentReading.Text)
-        Assert.True(m.TimerMainLoop.Enabled)
-        mLink.SetLoad(104000)
-        Assert.True(Until(Function() Weight() = "40"))
-        Assert.Single(mBoxes)
+        Assert.True(Until(Function() Weight() = "7"))
+        ' Card 3 leaves the bus: picking it names it, and card 7 stays in use.
+        File.Delete(mLink.CardFile(3))
+        m.MenuItem64(2).PerformClick()
+        Assert.Equal({"No response from RS485 address 3." & vbCrLf & "Please select another address."}, mBoxes.ToArray())
+        Assert.Equal(7, L.iFirstRS485Address)
+        Assert.True(m.MenuItem64(6).Checked And Not m.MenuItem64(2).Checked)
+        Assert.True(Until(Function() Weight() = "7"))
     End Sub
 
     <Fact>
