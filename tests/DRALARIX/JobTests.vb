@@ -60,7 +60,7 @@ Public Class CarHunterTests
         Master_M_Form = mMaster
         zast = New frmWelcome
         LORRALOR.GlobalConsts.F_SEL_PRT = New frmInitLCICPort
-        F_SEL_RS485Address = Nothing
+        F_SEL_RS485Address = Nothing : Flag_UserStoppedAddressScanning = False
         mMaster.Show()
         Assert.True(Wait(Function() CStr(M("sFlag_DynamicOrStatic_Mode")) = "(Static)" OrElse (Status() = 7 AndAlso mMaster.btnStart.Enabled)), "idle in the weighing mode")
     End Sub

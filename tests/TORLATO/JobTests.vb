@@ -49,7 +49,7 @@ Public Class TorlatoJobTests
         PortDialogTests.SaveConfig(mLink.PortName, 115200)
         File.WriteAllText("..\UseSerialPortOnly.txt", "UseSerialPortOnly")
         L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.iFirstRS485Address = 999 : L.Caption_defined_Flag = False
-        L.F_SEL_RS485Address = Nothing
+        L.F_SEL_RS485Address = Nothing : L.Flag_UserStoppedAddressScanning = False
         Dim app As Object = Activator.CreateInstance(GetType(FrmTORLATOS).Assembly.GetType("TORLATO.My.MyApplication"), True)
         app.GetType().GetMethod("OnCreateMainForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(app, Nothing)
         User_Picks_Channel(chan)

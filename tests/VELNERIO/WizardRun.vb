@@ -74,7 +74,7 @@ Public MustInherit Class WizardRun
         mLink.SetLoad(100000, 100000, 100000, 100000)
         PortDialogTests.SaveConfig(mLink.PortName, 115200)
         L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
-        L.F_SEL_RS485Address = Nothing : L.iFirstRS485Address = 999
+        L.F_SEL_RS485Address = Nothing : L.iFirstRS485Address = 999 : L.Flag_UserStoppedAddressScanning = False
         L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
         LORRALOR.ParamLockPW.iPARAM_LOCK_Status = 0 : LORRALOR.ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW = False
         Dim app As Object = Activator.CreateInstance(GetType(frm_LCIC_4CH_CALIB).Assembly.GetType("VELNERIO.My.MyApplication"), True)
