@@ -87,6 +87,7 @@ Public Class FrmDataLogger
         If sShortPortName.IndexOf("USB2SCI") >= 0 Then
             If F_SEL_RS485Address Is Nothing Then F_SEL_PRT.Scan_RS_485_Address()
             If ActivateNewAddress_New(iFirstRS485Address) <= 0 Then Return False
+            F_SEL_RS485Address.Hide()
         End If
         For iTry = 1 To 3
             Try

@@ -8,6 +8,7 @@
 '          --version X.YYY   firmware version instead of the type's default
 '          --load FILE       load file (default LCIC4CH_load.txt in the working folder)
 '          --password WORD   board lock word (default none)
+'          --bus 3,5,7       a bus of cards at these RS-485 addresses (see RS-485 below)
 '
 ' Load file, read again on every request: line n (n = 1..4) holds the A/D counts of channel n
 ' (the first word of the line counts; a missing, empty or unreadable line means the channel's

@@ -212,6 +212,7 @@ Public Class PortDialogTests
             master.Show()
             Assert.Equal({"3", "7"}, F_SEL_RS485Address.LstbxRS485AddressAuto.Items.Cast(Of String)().ToArray())
             Assert.Equal("USB2SCI port COM3", F_SEL_RS485Address.LbLRS485Port.Text)
+            Assert.False(F_SEL_RS485Address.Visible)
             Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled And master.MenuItem64(6).Enabled)
             Dim limit As Date = Now.AddSeconds(5)
             While master.LBLCurWgt.Text <> "3" AndAlso Now < limit
