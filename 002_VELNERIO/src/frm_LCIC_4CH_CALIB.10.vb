@@ -202,7 +202,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 Dim FrmSelectChannel1 As FrmSelectChannel = New FrmSelectChannel
                 FrmSelectChannel1.ShowDialog()
                 ' Mono leaves the other windows disabled when a modal dialog ends by Hide, as this one does.
-                zast2.Enabled = True : Me.Enabled = True
+                zast2.Enabled = True : Me.Enabled = True : F_SEL_PRT.Enabled = True
                 ' The channel is read only after the modal dialog closes.
                 giCurChan = FrmSelectChannel1.SelectedChannel2
             Else

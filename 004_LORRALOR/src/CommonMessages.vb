@@ -90,13 +90,15 @@ Public Module CommonMessages
 
     ''' <summary>
     ''' Ctrl+L shows or hides the language button; shown, the error line names missing or faulty
-    ''' language files.
+    ''' language files, and hiding it takes that line away again (any other message stays).
     ''' </summary>
     Public Sub Do_CTRL_L(ByVal btnLang As Button, ByVal lblErr As Label)
         btnLang.Visible = Not btnLang.Visible
         If btnLang.Visible And (sLang_Missing_files & sLang_Faulty_files) <> "" Then
             lblErr.Text = sLang_Missing_files & sLang_Faulty_files
             lblErr.Visible = True
+        ElseIf Not btnLang.Visible And lblErr.Text = sLang_Missing_files & sLang_Faulty_files Then
+            lblErr.Text = ""
         End If
     End Sub
 #End Region

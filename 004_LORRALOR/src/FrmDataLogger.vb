@@ -174,8 +174,29 @@ Public Class FrmDataLogger
                 ContextMenuSelectAddress.MenuItems.Add(MenuItem64(j))
                 MenuItem64(j).Enabled = (j + 1 <> iFirstRS485Address)
                 MenuItem64(j).Checked = Not MenuItem64(j).Enabled
+                AddHandler MenuItem64(j).Click, AddressOf SelectRS485address_Click
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' "RS485-&gt;n" selects card n, which the logger reads from then on; its item is checked and
+    ''' disabled, the previous card's enabled again. A card that does not answer leaves the card in use.
+    ''' </summary>
+    Private Sub SelectRS485address_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim iAddress As Integer = CInt(CType(sender, MenuItem).Text.Substring("RS485->".Length))
+        TmrSampling.Enabled = False
+        If ActivateNewAddress_New(iAddress) <= 0 Then
+            MessageBox.Show("No response from address " & iAddress & vbLf & vbCr & "Please select another address.", "Attention!!!", MessageBoxButtons.OK)
+        Else
+            MenuItem64(iPrev_RS485Address - 1).Enabled = True
+            MenuItem64(iPrev_RS485Address - 1).Checked = False
+            MenuItem64(iAddress - 1).Enabled = False
+            MenuItem64(iAddress - 1).Checked = True
+            iFirstRS485Address = iAddress
+            iPrev_RS485Address = iAddress
+        End If
+        TmrSampling.Enabled = True
     End Sub
 
     ''' <summary>

@@ -246,6 +246,34 @@ Public Class PortDialogTests
         End Using
     End Sub
 
+    ''' <summary>Issue 21: the right-click menu switches the logger to the card picked; a card off the bus leaves the one in use.</summary>
+    <Fact>
+    Public Sub Job6_the_address_menu_switches_the_logger_to_the_card_picked()
+        Using link As New ControllerLink(3, "--bus", "3,5"), user As Timer = ControllerLink.Address_Window_User()
+            SaveConfig(link.PortName, 115200)
+            Dim master As FrmDataLogger = NewProgram()
+            master.Show()
+            Dim shows As Func(Of String, Boolean) = Function(w)
+                                                        Dim limit As Date = Now.AddSeconds(5)
+                                                        While master.LBLCurWgt.Text <> w AndAlso Now < limit
+                                                            Delay(50)
+                                                        End While
+                                                        Return master.LBLCurWgt.Text = w
+                                                    End Function
+            Assert.True(shows("3"))
+            master.MenuItem64(4).PerformClick()
+            Assert.True(shows("5"))
+            Assert.True(master.MenuItem64(4).Checked And Not master.MenuItem64(4).Enabled And master.MenuItem64(2).Enabled And Not master.MenuItem64(2).Checked)
+            master.MenuItem64(2).PerformClick()
+            Assert.True(shows("3"))
+            File.Delete(link.CardFile(5))
+            Assert.Equal("No response from address 5" & vbLf & vbCr & "Please select another address.", TorlatoJobTests.Answer("OK", AddressOf master.MenuItem64(4).PerformClick))
+            Delay(500)
+            Assert.True(shows("3"))
+            Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled And master.MenuItem64(4).Enabled)
+        End Using
+    End Sub
+
     ''' <summary>The scan's way out: no address answers ("Yes" = another port), or the user's Stop; the user then takes a USB port.</summary>
     <Theory, InlineData("none"), InlineData("stop")>
     Public Sub Job6_no_address_found_or_Stop_leads_to_another_port(ByVal how As String)

@@ -53,6 +53,25 @@ Public Class TorlatoKeyTests
         Assert.True(CBool(Field("Save_Board_Flag")))
     End Sub
 
+    ''' <summary>Issue 23: Ctrl+L shows the language button with the missing files' line and hides both; an edit is then saved.</summary>
+    <Fact>
+    Public Sub Job4_after_Ctrl_L_twice_an_edit_enables_Save_and_Save_writes_it()
+        Dim m As FrmTORLATOS = Start(3)
+        SendKeys.SendWait("^l")
+        Assert.True(m.btnLang.Visible)
+        Assert.Contains("Settings_Messages.txt", m.lblErrMessage.Text)
+        SendKeys.SendWait("^l")
+        Assert.False(m.btnLang.Visible)
+        m.txtThreshold.Select()
+        m.txtThreshold.Text = "35"
+        SendKeys.SendWait("{ENTER}")
+        Assert.True(m.btnSaveToBoard.Enabled And m.btnSaveToBoard.Focused)
+        SendKeys.SendWait(" ")
+        Assert.True(CBool(Field("Save_Board_Flag")))
+        Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
+        Assert.Equal("35", Board(1042))
+    End Sub
+
     <Fact>
     Public Sub Job3_a_name_typed_into_the_library_box_lands_there_and_Advanced_opens_from_its_button()
         Dim m As FrmTORLATOS = Start(1)

@@ -37,6 +37,14 @@ Public Class VelnerioJobTests
         Assert.False(V.zast2.Visible)
     End Sub
 
+    ''' <summary>Issue 22: the port picked in the port dialog, the dialog is gone once the wizard is at step 1.</summary>
+    <Fact>
+    Public Sub Job1_the_port_dialog_is_gone_at_step_1()
+        mAskPort = True
+        Start_Program()
+        Assert.False(L.F_SEL_PRT.Visible)
+    End Sub
+
     ''' <summary>Goes to step 3: Next at step 1 and at step 2.</summary>
     Private Sub To_Step_3()
         m.btnNext.PerformClick()

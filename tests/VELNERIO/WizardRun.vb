@@ -9,7 +9,7 @@ Imports L = LORRALOR.GlobalConsts
 ''' <summary>
 ''' The calibration wizard's run for the VELNERIO tests: started as My.Application starts it
 ''' (OnCreateMainForm, then the main window's first Activated), on the port remembered in
-''' "..\LastPortConfig.txt", with the controller stand-in behind COM3 in a run folder of its own.
+''' "..\LastPortConfig.txt" (or picked in the port dialog), with the controller stand-in behind COM3 in a run folder of its own.
 ''' A timer plays the user (see User).
 ''' </summary>
 Public MustInherit Class WizardRun
@@ -31,6 +31,8 @@ Public MustInherit Class WizardRun
     ''' <summary>Words for the password window ("|" between words typed in turn), and each typed with whether OK was then enabled.</summary>
     Protected ReadOnly mWords As New Queue(Of String)
     Protected ReadOnly mTyped As New List(Of String)
+    ''' <summary>No port is remembered: the user picks the card's port in the port dialog.</summary>
+    Protected mAskPort As Boolean
 
     Public Sub New()
         ' Windows that other programs' tests left open would reach this program's Master_M_Form.
@@ -72,7 +74,7 @@ Public MustInherit Class WizardRun
     Protected Sub Start_Program(ByVal ParamArray options() As String)
         mLink = New ControllerLink(3, options)
         mLink.SetLoad(100000, 100000, 100000, 100000)
-        PortDialogTests.SaveConfig(mLink.PortName, 115200)
+        If Not mAskPort Then PortDialogTests.SaveConfig(mLink.PortName, 115200)
         L.MasterForm_Flag = False : L.iBaudRateCur = 115200 : L.sShortPortName_defined_Flag = False : L.Caption_defined_Flag = False
         L.F_SEL_RS485Address = Nothing : L.iFirstRS485Address = 999 : L.Flag_UserStoppedAddressScanning = False
         L.Zast_Close_Flag = False : V.giCurChan = 1 : L.Full_Library_Dir_name = CurDir() & "\Library"
@@ -94,6 +96,12 @@ Public MustInherit Class WizardRun
         mUser = New Timer With {.Interval = 100}
         AddHandler mUser.Tick,
             Sub()
+                If mAskPort AndAlso L.F_SEL_PRT.Visible Then
+                    mAskPort = False
+                    L.F_SEL_PRT.ChkFast_Start_Selected_Port.Checked = False
+                    L.F_SEL_PRT.Port_LIST.SelectedIndex = L.F_SEL_PRT.Port_LIST.FindStringExact(mLink.PortName)
+                    L.F_SEL_PRT.btnStart.PerformClick()
+                End If
                 If V.zast2.Visible AndAlso V.zast2.LBLClick.Visible Then V.zast2.Flag_GoTo_Cont = True
                 Dim dlg As FrmSelectChannel = Application.OpenForms.OfType(Of FrmSelectChannel)().FirstOrDefault(Function(f) f.Visible)
                 If dlg IsNot Nothing AndAlso dlg.btnChannels(mUserChannel) IsNot Nothing Then
