@@ -22,6 +22,9 @@ Partial Public Class FrmTORLATOS
 
             Case gc1FILL_Card_version1
                 SaveToBoard_FILL_Parameters(0)
+                ' Its read-back enabled the boxes again; as at the click, they stay disabled until the
+                ' save with its board reset is over, so no edit (here or in Advanced) is made during it.
+                Do_txt_enabled(False)
 
                 ' The output-4 form is shown yellow while its parameters are written, then takes
                 ' the form's back color.

@@ -488,6 +488,8 @@ INVALID_DATA1:
             ReDo()
             btnUnReDo.Text = "UnDo"
         End If
+        ' The boxes' own check only enables Save; the main window's check disables it when nothing is changed any more.
+        Master_M_Form.Are_data_changed()
         If UnReDoCounter > 0 Then btnUnReDo.Enabled = True
         UnReDoCounter = UnReDoCounter + 1
     End Sub

@@ -3,7 +3,8 @@ Imports TORLATO
 Imports Tests.TorlatoJobTests
 
 ''' <summary>
-''' Issue 18's jobs: the first Save on a Fill card, and keys and typing that reach the main window,
+''' Issue 18's jobs: the first Save on a Fill card, and keys and typing that reach the main window
+''' (issues 23 and 24: saves after Ctrl+L and after Advanced edits),
 ''' from the program's start as TorlatoJobTests starts it. Keys go through the input path
 ''' (SendKeys: to the control that holds the focus, the form's KeyPreview first).
 ''' </summary>
@@ -70,6 +71,57 @@ Public Class TorlatoKeyTests
         Assert.True(CBool(Field("Save_Board_Flag")))
         Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
         Assert.Equal("35", Board(1042))
+    End Sub
+
+    ''' <summary>The user's mouse click (xdotool) on a control; a disabled one ignores it. The pause after it keeps the next click from making a double click.</summary>
+    Private Shared Sub MouseClick(ByVal c As Control)
+        Dim p As Point = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
+        Process.Start("xdotool", "mousemove " & p.X & " " & p.Y & " click 1").WaitForExit()
+        Until(Function() False, 700)
+    End Sub
+
+    ''' <summary>
+    ''' Issue 24: the user edits Advanced's Delay again as soon as the first Save has read it back
+    ''' and the box can be edited, and saves again once Save is enabled: both values are written.
+    ''' </summary>
+    <Fact>
+    Public Sub Job5_a_second_Save_writes_the_Advanced_edit_made_after_the_first()
+        Dim m As FrmTORLATOS = Start(1)
+        m.BtnOutput4.PerformClick()
+        Dim box As TextBox = m.frm_Output4.txtDelay_before_picking_up_the_Result
+        box.Text = "150"
+        MouseClick(m.btnSaveToBoard)
+        Dim bSaved As Boolean
+        Dim user As New Timer With {.Interval = 200}
+        AddHandler user.Tick, Sub()
+                                  If box.Text = "150" AndAlso box.BackColor = Color.White AndAlso box.Enabled Then box.Text = "200"
+                                  If box.Text = "200" AndAlso m.btnSaveToBoard.Enabled AndAlso Not bSaved Then bSaved = True : MouseClick(m.btnSaveToBoard)
+                              End Sub
+        user.Start()
+        Assert.True(Until(Function() bSaved AndAlso Not CBool(Field("Save_Board_Flag")), 90000))
+        user.Dispose()
+        Assert.Equal("200", Board(309))
+    End Sub
+
+    ''' <summary>Issue 24: Advanced edits taken back by its UnDo leave Save disabled; a click on it saves nothing, and a Setpoint edit is then written.</summary>
+    <Fact>
+    Public Sub Job5_after_Advanced_UnDo_Save_is_disabled_and_a_Setpoint_edit_is_written()
+        Dim m As FrmTORLATOS = Start(1)
+        m.BtnOutput4.PerformClick()
+        Dim o As OUTPUT4 = m.frm_Output4
+        o.txtDelay_before_picking_up_the_Result.Text = "150"
+        o.txtOutput4onAfterEndFiLL.Text = "2500"
+        o.btnUnReDo.PerformClick()
+        Assert.Equal({"ReDo", "0", "3000"}, {o.btnUnReDo.Text, o.txtDelay_before_picking_up_the_Result.Text, o.txtOutput4onAfterEndFiLL.Text})
+        Assert.False(m.btnSaveToBoard.Enabled)
+        MouseClick(m.btnSaveToBoard)
+        Assert.False(CBool(Field("Save_Board_Flag")))
+        m.txtSetpoint1.Select()
+        m.txtSetpoint1.Text = "700"
+        Assert.True(m.btnSaveToBoard.Enabled)
+        MouseClick(m.btnSaveToBoard)
+        Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
+        Assert.Equal("700", Board(1101))
     End Sub
 
     <Fact>
