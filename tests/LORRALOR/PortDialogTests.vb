@@ -238,13 +238,18 @@ Public Class PortDialogTests
             Assert.Equal("USB2SCI port COM3", F_SEL_RS485Address.LbLRS485Port.Text)
             Assert.False(F_SEL_RS485Address.Visible)
             Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled And master.MenuItem64(6).Enabled)
-            Dim limit As Date = Now.AddSeconds(5)
-            While master.LBLCurWgt.Text <> "3" AndAlso Now < limit
-                Delay(50)
-            End While
-            Assert.Equal("3", master.LBLCurWgt.Text)   ' card 3 weighs 3 kg
+            Assert.True(Shows(master, "3"))   ' card 3 weighs 3 kg
         End Using
     End Sub
+
+    ''' <summary>Lets the logger sample until its weight panel shows w (5 s at most).</summary>
+    Private Shared Function Shows(ByVal master As FrmDataLogger, ByVal w As String) As Boolean
+        Dim limit As Date = Now.AddSeconds(5)
+        While master.LBLCurWgt.Text <> w AndAlso Now < limit
+            Delay(50)
+        End While
+        Return master.LBLCurWgt.Text = w
+    End Function
 
     ''' <summary>Issue 21: the right-click menu switches the logger to the card picked; a card off the bus leaves the one in use.</summary>
     <Fact>
@@ -253,23 +258,16 @@ Public Class PortDialogTests
             SaveConfig(link.PortName, 115200)
             Dim master As FrmDataLogger = NewProgram()
             master.Show()
-            Dim shows As Func(Of String, Boolean) = Function(w)
-                                                        Dim limit As Date = Now.AddSeconds(5)
-                                                        While master.LBLCurWgt.Text <> w AndAlso Now < limit
-                                                            Delay(50)
-                                                        End While
-                                                        Return master.LBLCurWgt.Text = w
-                                                    End Function
-            Assert.True(shows("3"))
+            Assert.True(Shows(master, "3"))
             master.MenuItem64(4).PerformClick()
-            Assert.True(shows("5"))
+            Assert.True(Shows(master, "5"))
             Assert.True(master.MenuItem64(4).Checked And Not master.MenuItem64(4).Enabled And master.MenuItem64(2).Enabled And Not master.MenuItem64(2).Checked)
             master.MenuItem64(2).PerformClick()
-            Assert.True(shows("3"))
+            Assert.True(Shows(master, "3"))
             File.Delete(link.CardFile(5))
             Assert.Equal("No response from address 5" & vbLf & vbCr & "Please select another address.", TorlatoJobTests.Answer("OK", AddressOf master.MenuItem64(4).PerformClick))
             Delay(500)
-            Assert.True(shows("3"))
+            Assert.True(Shows(master, "3"))
             Assert.True(master.MenuItem64(2).Checked And Not master.MenuItem64(2).Enabled And master.MenuItem64(4).Enabled)
         End Using
     End Sub
