@@ -78,6 +78,13 @@ Public Class LanroBex
             g.DrawLine(inactivePen, 0, CType((space + 10), Integer), Me.Width, CType((space + 10), Integer))
         End If
 
+        activeColor.Dispose()
+        inactiveColor.Dispose()
+        disabledColor.Dispose()
+        activePen.Dispose()
+        inactivePen.Dispose()
+        sf.Dispose()
+
     End Sub
 
 #End Region
