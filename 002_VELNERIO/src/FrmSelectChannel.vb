@@ -101,7 +101,7 @@ Public Class FrmSelectChannel
 
                 Me.LbLTime(k2) = New System.Windows.Forms.Label
                 Me.LbLTime(k2).Location = LbLTimeBase.Location
-                Me.LbLTime(k2).Name = "btnChannel" & k2.ToString
+                Me.LbLTime(k2).Name = "LbLTime" & k2.ToString
                 Me.LbLTime(k2).Size = LbLTimeBase.Size
                 Me.LbLTime(k2).TabIndex = 3 + k2
                 Me.LbLTime(k2).Text = "Time" & k2.ToString
@@ -140,7 +140,7 @@ Public Class FrmSelectChannel
                     Me.LbLTime(k2).Text = "Time: " & Master_M_Form.ChannelCalibTime(k2)
                 End If
             Catch ex As Exception
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
             End Try
         Next k2
 
