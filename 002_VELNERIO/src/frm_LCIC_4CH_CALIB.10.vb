@@ -443,7 +443,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 Is_Default = True
             End Try
         Else
-            LbLZeroA2D_LC.Text = CStr(0.01)
+            LbLGainStep1Val.Text = CStr(0.01)
             If IsNumeric2(LbLGainStep1Val.Text) Then
                 dGain_old = CDbl(LbLGainStep1Val.Text)
             Else
