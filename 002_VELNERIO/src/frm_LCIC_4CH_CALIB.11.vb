@@ -78,7 +78,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                         End If
                     End If
                 Else
-                    Stop
+                    ibool += 1
                 End If
             End If
 
@@ -234,7 +234,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
         If iMin <= Gained_Weight And Gained_Weight <= iMmax Then
             Return (True)
         Else
-            Return (True)
+            Return (False)
         End If
     End Function 'Expected_Weight
 
@@ -282,7 +282,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 ssss = Min_n.ToString("00") & ":" & iMMmm.ToString("00")
 
             Else
-                ssss = "13:13"
+                ssss = (HH_mm \ 100).ToString("00") & ":" & (HH_mm Mod 100).ToString("00")
             End If
         Catch ex As Exception
             Stop
