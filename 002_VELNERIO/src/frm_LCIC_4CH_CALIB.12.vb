@@ -236,7 +236,10 @@ Again101:
 
 
         Catch ex As Exception
-
+            Print_Exceptions("Save_Calib_2_Library", ex.ToString)
+            Throw
+        Finally
+            FileSystem.FileClose(file_num)
         End Try
     End Sub
 
@@ -789,8 +792,21 @@ Again101:
                 End If
             End If
         Catch ex As Exception
-            Debugger.Break()
-
+            Print_Exceptions("Try_Save_To_Bord", ex.ToString)
+            Save_Calibration_Flag = False
+            FLag_TMP_Save_Board = False
+            Flag_Fast_dig_calibInProcess = False
+            Progress_Bar1.Visible = False
+            ProgressBarLC.Visible = False
+            ProgressBar1.Visible = False
+            GrSteps.Enabled = True
+            GrBoxParameters.Enabled = True
+            Do_txt_enabled(True)
+            btnBack.Enabled = True
+            btnNext.Enabled = True
+            btnCancel.Enabled = True
+            MessageBox.Show(ex.Message, cAttention, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Try_Save_To_Bord = 0
 
         End Try
 
