@@ -208,7 +208,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 
     ''' <summary>
     ''' The digits between the command letter and the first vbCr are the parameter number, e.g.
-    ''' "R966" &amp; vbCr gives "966" and L = 3; numbers up to 10 use L = 1. A good reply starts
+    ''' "R966" &amp; vbCr gives "966" and L = 3; numbers below 10 use L = 1. A good reply starts
     ''' with that number, one separator character, the value and a vbCr: "966 123" &amp; vbCr gives
     ''' "123".
     ''' </summary>
@@ -220,7 +220,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
         Dim iR As Integer = R_command.IndexOf(vbCr)
         If iR >= 0 Then TheChar = R_command.Substring(1, iR - 1)
         Dim L As Integer
-        If CInt(TheChar) > 10 Then
+        If CInt(TheChar) >= 10 Then
             L = 2
             L = TheChar.Length
         Else
@@ -506,12 +506,10 @@ Partial Public Class frm_LCIC_4CH_CALIB
                     fCurrentValue = fDefaultValue
                 End If
             Catch ex As Exception
-                If ex.Message = "Arithmetic operation resulted in an overflow." Then
 
-                    fCurrentValue = fDefaultValue
+                fCurrentValue = fDefaultValue
 
-                    Board_not_calibrated_Flag = True
-                End If
+                Board_not_calibrated_Flag = True
             End Try
         Else
             Board_not_calibrated_Flag = True
