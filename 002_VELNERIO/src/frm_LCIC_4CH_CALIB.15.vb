@@ -138,7 +138,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             If Not (sResponse.Substring(0, 12) = cW_command.Substring(0, 12)) Then
                 Write_LCIC_WIM_6("W190" & vbCr & "12345" & vbCr, "190", LBLWork, "000000", sResponse2, pbProgressBar)
                 Read_LCIC_WIM3("R190" & vbCr, "0", LBLWork, "0", sResponse)
-                If Not (sResponse.Substring(0, 12) = cW_command.Substring(0, 12)) Then
+                If sResponse.Length < 12 OrElse Not (sResponse.Substring(0, 12) = cW_command.Substring(0, 12)) Then
                     ParamLockPW.Update_PW_Timeout()
                     MessageBox.Show(sE_SquareError, sCriticalError, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ParamLockPW.Update_PW_Timeout()
