@@ -47,9 +47,9 @@ Partial Public Class frm_LCIC_4CH_CALIB
         Dim LastCRPos, LenkR, LastBeginEscapeKf, LastCRcounter, i, K As Integer
         Dim sLastCRResponse(15) As String
 
-        ' Numbers above 10 are matched on their full text. Otherwise only the first character of
+        ' Numbers from 10 up are matched on their full text. Otherwise only the first character of
         ' the response is compared. Non-numeric text makes CDbl throw.
-        If CDbl(R_command_number) > 10 Then
+        If CDbl(R_command_number) >= 10 Then
             K = R_command_number.Length
         Else
             K = 1
@@ -77,7 +77,7 @@ Read_LCIC_WIM3_again:
                     End If
                     ' This counter is shared with the CR check below, so both checks together
                     ' allow about 10 retries, 10 ms apart. After that a message is shown and
-                    ' parsing goes on with the last response.
+                    ' parsing goes on with the last response if it has a CR after the prefix.
                     LastCRcounter = LastCRcounter + 1
                     If LastCRcounter > 10 Then
                         MessageBox.Show("kE <> kR - 4 " & CStr(LastBeginEscapeKf) & _
@@ -95,6 +95,7 @@ Read_LCIC_WIM3_again:
                     LastCRcounter = LastCRcounter + 1
                     If LastCRcounter > 10 Then
                         MessageBox.Show("LastCRcounter " & CStr(LastCRcounter))
+                        Exit Sub
                     Else
                         Delay(10)
                         GoTo Read_LCIC_WIM3_again
