@@ -13,9 +13,10 @@ Partial Public Class frm_LCIC_4CH_CALIB
             Do_Interface_ForSIM_CALIBRATION(False)
             Exit Sub
         End If
-        Dim fa2D As Double = CDbl(DataToReturn)
+        Dim fa2D As Double
+        If IsNumeric2(DataToReturn) Then fa2D = CDbl(DataToReturn)
         'fa2D = A2D value
-        If fa2D < 0.5 Or fa2D > 3 Then
+        If IsNumeric2(DataToReturn) AndAlso (fa2D < 0.5 Or fa2D > 3) Then
             Do_Interface_ForSIM_CALIBRATION(False)
             Exit Sub
         End If
@@ -431,6 +432,7 @@ GAIN_SIM_Skipped:
             Me.Text = "GAIN=" & txtGAIN_Text & "    ZERO = " & txtZERO_A2D_REAL_Text
         Catch ex As Exception
             Add_to_LogFile("Do_CALIBEASY_Part1of2() ex=" & ex.Message)
+            iFlag = -123
         End Try
         Return iFlag
     End Function
