@@ -55,7 +55,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 End If
             Else
                 ' Last calibration type 11 enables Next even when no data changed.
-                If CDbl(LbLLastTypeCalib.Text) = 11 Then
+                If IsNumeric2(LbLLastTypeCalib.Text) AndAlso CDbl(LbLLastTypeCalib.Text) = 11 Then
                     btnNext.Enabled = True
                     If ChkFast_digital_calibration.Checked Then
                         btnNext.BackColor = Color.Red
