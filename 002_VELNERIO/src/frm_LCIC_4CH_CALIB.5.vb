@@ -350,8 +350,8 @@ cAttention, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefau
                 s_point &= "2"
                 fMaximumLoad = Convert.ToDouble(txtMaximumLoad.Text)
                 s_point &= "3"
-                ' Here exactly 3 is rejected as well, whereas Validation_test accepts 3.
-                If fMaximumLoad <= 3 Then
+                ' As in Validation_test, exactly 3 is accepted.
+                If fMaximumLoad < 3 Then
 
                     s_point &= "4"
                     txtMaximumLoad.BackColor = Color.Yellow
@@ -366,14 +366,15 @@ cAttention, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefau
                     Exit Sub
                 End If
                 s_point &= "5"
-                ' Unlike the lower bound, this branch does not exit, so the capacity comparison
-                ' below still runs.
+                ' Like the lower bound, this branch exits, so the capacity comparison
+                ' below does not run.
                 If fMaximumLoad > cMaxLoadApplied Then
 
                     s_point &= "6"
                     txtMaximumLoad.BackColor = Color.Yellow
                     LbLNext.Text = "Value must be <= " & cMaxLoadApplied & " " & Cbx_Unit.Text
                     Do_EnDis_ableStep2(False, Me.txtMaximumLoad)
+                    Exit Sub
                 Else
 
                     s_point &= "7"
@@ -442,6 +443,7 @@ cAttention, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefau
 
         Catch exc As Exception
             s_point &= "J"
+            Print_Exceptions("txtMaximumLoad TextChanged " & s_point, exc.Message)
         End Try
 
     End Sub
@@ -724,7 +726,7 @@ cAttention, MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefau
             Case 5
                 Show_Step_5()
             Case Else
-                Print_Exceptions("CurStep = " & CurStep & " not exists", "Show step number")
+                Print_Exceptions("CurStep = " & step_number & " not exists", "Show step number")
         End Select
 
     End Sub
