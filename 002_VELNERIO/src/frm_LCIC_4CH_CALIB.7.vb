@@ -119,6 +119,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
         Call Do_CTRL_I_switch_Step5()
     End Sub
     Friend Sub btnNext__Click()
+        Dim iStepOnEntry As Integer = CurStep
         Try
             Call Update_PW_Timeout()
             If (CurStep = 2) Then
@@ -238,7 +239,9 @@ Rgg101:
                 Flag_Try_To_save_Calib = True
             End If
         Catch ex As Exception
-            Stop
+            CurStep = iStepOnEntry
+            Call Print_Exceptions("btnNext__Click", ex.Message)
+            MessageBox.Show(ex.Message, sError, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
