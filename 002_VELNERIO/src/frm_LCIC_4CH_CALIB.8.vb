@@ -17,6 +17,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 				' The buffer is filled in advance so the API has room to write the path.
 				Path1 = Path1 & Chr(48)
 			Next
+			PathLen = Len(Path1)
 			Call GetWindowsDirectory(Path1, PathLen)
 			' The API returns a null-terminated path, so everything from the first Chr(0) on is
 			' dropped.
@@ -87,6 +88,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 			m_CommPort.Close()
 
 		Catch Ex As Exception
+			m_CommPort.Close()
 			MessageBox.Show(sUnable2communicate_with_LCIC)
 		Finally
 
