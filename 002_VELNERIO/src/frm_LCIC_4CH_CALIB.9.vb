@@ -119,7 +119,7 @@ NextTry2:
                     txtControl.Text = Current_scale
                 End If
             Else 'no OK
-                Debugger.Break()
+                Add_to_LogFile("Write_LCIC_WIM_6() no OK in response")
             End If
             ' The progress bar advances even when no "OK" came back.
             Show_ProgressBar(Progress_Bar1)
