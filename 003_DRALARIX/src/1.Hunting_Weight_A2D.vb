@@ -253,6 +253,7 @@ Partial Public Class A2d_Weight
                 GrScaleLR(imScale).ResumeLayout(False)
                 GrCurrWgtLR(imScale).ResumeLayout(False)
                 GrSetZeroWgtToLR(imScale).ResumeLayout(False)
+                Me.ResumeLayout(False)
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                 GrHuntingControl.Top = GrScaleLR(imScale).Top + GrScaleLR(imScale).Height
             Catch ex As Exception
