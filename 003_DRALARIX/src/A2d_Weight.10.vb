@@ -191,7 +191,7 @@ Partial Public Class A2d_Weight
                 Call DeleteAllAxles()
                 Call Start_or_Finish_Truck(11)
                 If GetResultsImmediatellyOff = True Then
-                    GetResultsImmediatellyOff = setGetResultsImmediatelly(")")
+                    GetResultsImmediatellyOff = Not setGetResultsImmediatelly(")")
                 End If
 
             Case ciTruckStatusReady
@@ -356,7 +356,7 @@ Partial Public Class A2d_Weight
                                 sPlateNumber = CalAxleNumMsg.Substring(iCount_PlateNumber_Start + 2, _
                                                                    iSpeed_Unit_end - iCount_PlateNumber_Start - 2)
                             Else
-                                Stop
+                                Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                             End If
 
                         Else
@@ -367,13 +367,13 @@ Partial Public Class A2d_Weight
 
                         End If
 
-                        iCount_Total_Left_Start = CalAxleNumMsg.IndexOf(" (") ' we need sl.w avoid of dirty L:
+                        iCount_Total_Left_Start = CalAxleNumMsg.IndexOf(" (", Math.Max(CalAxleNumMsg.IndexOf("L:"), 0)) ' we need sl.w avoid of dirty L:
                         If iCount_Total_Left_Start > 0 Then
-                            iCount_Total_Left_End = CalAxleNumMsg.IndexOf("%)")
+                            iCount_Total_Left_End = CalAxleNumMsg.IndexOf("%)", iCount_Total_Left_Start)
                             If iCount_Total_Left_End > 0 Then
-                                ' This takes the text between the first " (" and the first "%)" in
-                                ' the reply. "(  0%)" gives "  0". A match at position 0 is
-                                ' treated as not found.
+                                ' This takes the text between the first " (" after "L:" and the
+                                ' next "%)" in the reply. "(  0%)" gives "  0". A match at
+                                ' position 0 is treated as not found.
                                 sTotalL = CalAxleNumMsg.Substring(iCount_Total_Left_Start + 2, iCount_Total_Left_End - iCount_Total_Left_Start - 2)
 
                                 iCount_Total_Right_Start = CalAxleNumMsg.IndexOf("R:")
@@ -382,7 +382,7 @@ Partial Public Class A2d_Weight
                                     ' the speed search, only sees text from "R:" onward.
                                     CalAxleNumMsg = CalAxleNumMsg.Substring(iCount_Total_Right_Start)
                                 Else
-                                    Stop
+                                    Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                                 End If
 
                                 iCount_Total_Right_Start = CalAxleNumMsg.IndexOf(" (")
@@ -399,7 +399,7 @@ Partial Public Class A2d_Weight
                                                 ' runs up to the speed unit.
                                                 sAverSpeed = CalAxleNumMsg.Substring(iCount_Speed_Start + 8, iSpeed_Unit_start - iCount_Speed_Start - 8)
                                             Else
-                                                Stop
+                                                Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                                             End If
                                         Else
                                             ' iCount_Error_Start is assigned only when "T:" was
@@ -411,19 +411,19 @@ Partial Public Class A2d_Weight
                                         End If
 
                                     Else
-                                        Stop
+                                        Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                                     End If
 
                                 Else
-                                    Stop
+                                    Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                                 End If
 
                             Else
-                                Stop
+                                Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                             End If
 
                         Else
-                            Stop
+                            Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                         End If
 
                         Frm_TruckSummary.LbLTrSumID.Text = txtTruckID.Text
@@ -445,7 +445,7 @@ Partial Public Class A2d_Weight
                         Call Print_Log_A2D_Wgt("GetTruckTotalSummary() ex " & ex.Message)
                     End Try
                 Else
-                    Stop
+                    Call Print_Log_A2D_Wgt("GetTruckTotalSummary() unexpected reply: " & CalAxleNumMsg)
                 End If
 
             End If
@@ -488,7 +488,7 @@ Partial Public Class A2d_Weight
         Dim ciAllowZeroExceedsRange As Integer = 170  ' = AllowChangeAZeroLimits
         Dim bAllowConditions As Boolean = False
         Dim sTmp As String = ""
-        Dim fMaxZero, fMinZero As Single
+        Dim fMaxZero, fMinZero As String
 
         fMaxZero = fAutoZeroMax1.ToString(Resolution_Format)
         fMinZero = fAutoZeroMin1.ToString(Resolution_Format)
