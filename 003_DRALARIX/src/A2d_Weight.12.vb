@@ -42,7 +42,7 @@ Partial Public Class A2d_Weight
                     STemp = STemp.Substring(0, RetCharsFromCOM)
                     Dim FoundError As Integer = STemp.IndexOf("Err=")
                     If FoundError >= 0 Then
-                        STemp = STemp.Substring(4)
+                        STemp = STemp.Substring(FoundError + 4)
                         Return STemp
                     End If
                 End If
@@ -755,7 +755,7 @@ Partial Public Class A2d_Weight
             GoToWimMode()
         End If
         If GetResultsImmediatellyOff = True Then
-            GetResultsImmediatellyOff = setGetResultsImmediatelly(")")
+            GetResultsImmediatellyOff = Not setGetResultsImmediatelly(")")
         End If
 
     End Sub
