@@ -287,10 +287,13 @@ LabelRetryCom16:
         DLED_Weight.Visible = FT
         LbLWeight.Visible = Not FT
         lblUnitNameWGT.Visible = FT
+        Dim wasOverflow As Boolean = Overflow_Flag
         Overflow_Flag = Not (FT)
         If Overflow_Flag Then
             Timer1.Enabled = Overflow_Flag
             Blok_AllTxtBoxes(LbLWeight, True)
+        ElseIf wasOverflow Then
+            Blok_AllTxtBoxes(LbLWeight, False)
         End If
         ' This only ever starts the timer. With no error flag set, it leaves the timer as it was.
         If txt_AutoStop_Invalid_flag Then
