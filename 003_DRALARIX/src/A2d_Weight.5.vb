@@ -242,6 +242,7 @@ Partial Public Class A2d_Weight
 
         Dim dSpeedDec As String
         Read_LCIC_WIM(getRAddr(0, ciA315_SpeedFormat), LBLWork, "0", dSpeedDec, "0")
+        If dSpeedDec = "" Then dSpeedDec = "0"
         ' Board value 1 or 2 sets the speed decimals; any other value gives whole numbers.
         Select Case CInt(dSpeedDec)
             Case 1
@@ -254,23 +255,29 @@ Partial Public Class A2d_Weight
 
         'Read Filter from board to Ch array.
         Dim sDQuautDec As String
+        LBLWork.Text = "50"
         Read_LCIC_WIM(getRAddr(1, ciA23_Filter1), LBLWork, "0", sDQuautDec, "50")
         ' Values are parsed back from LBLWork.Text, so an unreadable board value falls back to the
         ' default passed in ("50", or cD_MaxZeroShift).
         iFilterForCh(1) = CInt(LBLWork.Text)
 
+        LBLWork.Text = "50"
         Read_LCIC_WIM(getRAddr(2, ciA23_Filter1), LBLWork, "0", sDQuautDec, "50")
         iFilterForCh(2) = CInt(LBLWork.Text)
 
+        LBLWork.Text = cD_MaxZeroShift
         Read_LCIC_WIM(getRAddr(1, ciA330_MaxZeroShift), LBLWork, "0", sDQuautDec, cD_MaxZeroShift)
         fMaxZeroShiftCh(1) = CSng(LBLWork.Text)
+        LBLWork.Text = cD_MaxZeroShift
         Read_LCIC_WIM(getRAddr(2, ciA330_MaxZeroShift), LBLWork, "0", sDQuautDec, cD_MaxZeroShift)
         fMaxZeroShiftCh(2) = CSng(LBLWork.Text)
 
         ' Thresholds pass through Resolution_Format, so the stored value is already rounded to
         ' display resolution.
+        LBLWork.Text = "50"
         Read_LCIC_WIM(getRAddr(1, ciA42_WIM_THRESHOLD_N), LBLWork, Resolution_Format, sDQuautDec, "50")
         fWimThresholdForCh(1) = CSng(LBLWork.Text)
+        LBLWork.Text = "50"
         Read_LCIC_WIM(getRAddr(2, ciA42_WIM_THRESHOLD_N), LBLWork, Resolution_Format, sDQuautDec, "50")
         fWimThresholdForCh(2) = CSng(LBLWork.Text)
     End Sub
@@ -536,9 +543,9 @@ Partial Public Class A2d_Weight
             Exit Sub
         End If
 
-        ' Numbers above 10 are compared over their full length; others are compared over one
+        ' Numbers from 10 up are compared over their full length; others are compared over one
         ' character.
-        If CInt(R_command_Number) > 10 Then
+        If CInt(R_command_Number) >= 10 Then
             iLengthR_command_Number = 2
             iLengthR_command_Number = R_command_Number.Length
         Else
@@ -591,7 +598,7 @@ Partial Public Class A2d_Weight
                     ' program, and anything else shows "Error reading". irep is not reset, so
                     ' after a retry the next mismatch comes straight back here.
                     If irep >= 10 Then
-                        Select Case Exit_From_XXX_mode(sResponse, "WIM-mode")
+                        Select Case Exit_From_XXX_mode(sResponse, "Wim-mode")
                             Case 1 : Continue Do
                             Case 0 : End_Application()
                             Case Else
@@ -622,7 +629,7 @@ Partial Public Class A2d_Weight
         Dim sRArray(15) As String
         Dim irep As Int32
 
-        If R_command_number > 10 Then
+        If R_command_number >= 10 Then
             iLengthR_command_Number = R_command_number.Length
         Else
             iLengthR_command_Number = 1
