@@ -330,7 +330,10 @@ again:
                         Return True
                     End If
                 Catch ex As Exception
-                    Return True
+                    sResponse = m_CommPort.InputStreamString & ""
+                    If sResponse.IndexOf("-mode") > 0 Then
+                        Return True
+                    End If
                 End Try
 
                 ' "OK" must appear after the first character. iCnt grows twice on each failed
@@ -381,7 +384,7 @@ again:
 
                             If Setpoint_is_defined_Flag(i) = False Then
 
-                                If LbLErrorMessage.Text <> "" Then
+                                If LbLErrorMessage.Text <> "" AndAlso LbLErrorMessage.Text <> cSetpointMsg Then
                                     Send_To_Stack_Push_ErrMsg(LbLErrorMessage.Text)
                                 End If
 
@@ -682,7 +685,10 @@ again:
             End If
 
             m_CommPort.WriteCOM("x")
-            m_CommPort.ReadCOM(4)
+            Try
+                m_CommPort.ReadCOM(4)
+            Catch ex As Exception
+            End Try
             MySleep(10)
             res = m_CommPort.InputStreamString
             If res.IndexOf("ms=") >= 0 Then
