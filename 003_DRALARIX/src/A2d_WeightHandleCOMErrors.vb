@@ -244,7 +244,7 @@ Partial Public Class A2d_Weight
                 Return 0
             End If
 
-            position = 1
+            position = 0
             Dim i As Integer
             i = 0
             While (i >= 0)
@@ -581,7 +581,11 @@ Start:
         End If
         ' Get parameters for Zeroing
         Call Read_LCIC_WIM("R" & CStr(ZeroTimeLimit_N) & vbCr, txtZeroMax, "0", FieldResponse, CStr(500))
-        iZeroAverDelay = CInt(FieldResponse)
+        If IsNumeric2(FieldResponse) Then
+            iZeroAverDelay = CInt(FieldResponse)
+        Else
+            iZeroAverDelay = 500
+        End If
 
         Call Read_Filters_Parameters()
 
