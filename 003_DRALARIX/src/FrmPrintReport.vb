@@ -45,6 +45,7 @@ Public Class FrmPrintReport
         Catch ex As Exception
             MessageBox.Show("An error occurred while trying to load the document for Print Preview. Make sure you currently have access to a printer. A printer must be connected and accessible for Print Preview to work.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+        pp.Dispose()
     End Sub
 
     Private Sub btnPageSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPageSetup.Click
@@ -60,7 +61,7 @@ Public Class FrmPrintReport
         psd = New PageSetupDialog
         With psd
             .Document = pdoc
-            .PageSettings = pdoc.DefaultPageSettings
+            .PageSettings = CType(pdoc.DefaultPageSettings.Clone(), Printing.PageSettings)
             ' Margins are in hundredths of an inch, so 20 is 0.2 inch on every side.
             Dim m As New Printing.Margins()
             m.Left = 20
@@ -86,7 +87,7 @@ Public Class FrmPrintReport
     ''' </summary>
     Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdoc.PrintPage
         Debug.WriteLine("Print Document")
-        Dim font As New Font("Microsoft Sans Serif", 24)
+        Dim font As Font
         font = txtResults.Font
         Dim pageSetup As Printing.PageSettings = pdoc.DefaultPageSettings
         ' For example, 850 x 1100 paper with 20 margins gives 810 wide by 1060 high.
