@@ -10,6 +10,7 @@ Public Class frmGraph
     ''' </summary>
     Private Const ciShowNextSample_sec As Integer = 10
     Private Flag_1 As Boolean = False
+    Private Flag_MsgJiggle As Boolean = False
     Private SamplingRate As Single
     Private iGraphHeight4Win7 As Integer
     Friend CopyLogFileCounter As Integer = 0
@@ -251,8 +252,12 @@ Public Class frmGraph
         LbLLast_sampleValue.Visible = True
         LbLLast_sampleUnit.Visible = True
         ' The period is rounded to whole seconds, so 9.6 counts as 10 and shows the countdown.
-        ' Text that is not numeric throws here, because it is not checked like the fields above.
-        iWgtSample_sec = CSng(Master_M_Form.TxtSamplingRate_sec_Text)
+        ' Text that is not numeric falls back to the 0.02 default, as for the fields above.
+        If IsNumeric2(Master_M_Form.TxtSamplingRate_sec_Text) = True Then
+            iWgtSample_sec = CSng(Master_M_Form.TxtSamplingRate_sec_Text)
+        Else
+            iWgtSample_sec = 0.02
+        End If
         If iWgtSample_sec >= ciShowNextSample_sec Then
             LbLNextSample.Text = "Next sample in "
             iNextSampleCounter = iWgtSample_sec
@@ -433,7 +438,11 @@ Public Class frmGraph
         Locate = 20
         Dim sngTimeEnd As Single = pctXscale.Width
         ' Narrow strips draw nothing and leave XscaleMax unchanged.
-        If sngTimeEnd < 120 Then Exit Sub
+        If sngTimeEnd < 120 Then
+            BlackPen.Dispose()
+            BrushObject.Dispose()
+            Exit Sub
+        End If
 
         ' One division per roughly 100 px, plus one. Example: width 658 gives 1 + CInt(6.58) = 8
         ' divisions of 82.25 px. XscaleMax takes this count, and ChangeXscale and Do_Sortiii rely
@@ -472,6 +481,8 @@ Public Class frmGraph
         ' The oscilloscope's vertical grid follows the tick spacing, replacing the width/10 set at
         ' load.
         OscGraph.GridStepX = Steps
+        BlackPen.Dispose()
+        BrushObject.Dispose()
 
     End Sub
     Private Sub tmrGraph_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrGraph.Tick
@@ -509,9 +520,10 @@ Public Class frmGraph
             If lblMsg_text.Visible = True Then
                 Dim ic As Integer = 3
                 LbLLast_sampleValue.ForeColor = System.Drawing.Color.Red
-                ' The parity of Left flips on every ±3 step, so the message jiggles between two
-                ' positions on alternate ticks. The sample value moves the opposite way.
-                If lblMsg_text.Left Mod 2 = 0 Then
+                ' A toggle flips on every tick, so the message jiggles between two positions on
+                ' alternate ticks. The sample value moves the opposite way.
+                Flag_MsgJiggle = Not Flag_MsgJiggle
+                If Flag_MsgJiggle Then
                     lblMsg_text.Left = lblMsg_text.Left + ic
                     LbLLast_sampleValue.Left = LbLLast_sampleValue.Left - ic
                 Else
@@ -738,8 +750,8 @@ Public Class frmGraph
         Dim curYX, curILabel, curIwidth As Single, curStartY, curEndY As Single
         Dim DeltaYX As Single
         Dim AutoFormat As String
-        minYX = CSng(Me.txtMinRange.Text)
-        maxYX = CSng(Me.txtMaxRange.Text)
+        If IsNumeric2(Me.txtMinRange.Text) = True Then minYX = CSng(Me.txtMinRange.Text) Else minYX = CSng(MinTemp)
+        If IsNumeric2(Me.txtMaxRange.Text) = True Then maxYX = CSng(Me.txtMaxRange.Text) Else maxYX = CSng(MaxTemp)
         DeltaYm = maxYX - minYX
 
         yY11 = pctYscale.Width
@@ -767,6 +779,10 @@ Public Class frmGraph
             Curg.DrawLine(BlackPen, yY11, yLin, yY22, xx2)
 
         Next
+        Curg1.Dispose()
+        BlackPen.Dispose()
+        YellowPen.Dispose()
+        BrushObject.Dispose()
     End Sub
 
 
@@ -845,8 +861,10 @@ Public Class frmGraph
             Exit Sub
         End If
 
-        Dim MaxValue As Single = Master_M_Form.TxtGraphMaxWgt_Text
-        Dim MinValue As Single = Master_M_Form.TxtGraphMinWgt_Text
+        Dim MaxValue As Single
+        Dim MinValue As Single
+        If IsNumeric2(Master_M_Form.TxtGraphMaxWgt_Text) = True Then MaxValue = Master_M_Form.TxtGraphMaxWgt_Text Else MaxValue = Master_M_Form.TxtGraphMaxWgt_Text_Def
+        If IsNumeric2(Master_M_Form.TxtGraphMinWgt_Text) = True Then MinValue = Master_M_Form.TxtGraphMinWgt_Text Else MinValue = Master_M_Form.TxtGraphMinWgt_Text_Def
         Dim temp As Single
         Dim maxi, i As Integer
         Dim HHH As Single
