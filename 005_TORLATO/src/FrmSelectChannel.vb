@@ -97,7 +97,7 @@ Public Class FrmSelectChannel
 
                 LbLTime(i) = New Label
                 LbLTime(i).Location = LbLTimeBase.Location
-                LbLTime(i).Name = "btnChannel" & i
+                LbLTime(i).Name = "LbLTime" & i
                 LbLTime(i).Size = LbLTimeBase.Size
                 LbLTime(i).TabIndex = 3 + i
                 LbLTime(i).Text = "Time" & i
@@ -135,9 +135,10 @@ Public Class FrmSelectChannel
                 End If
 
             Catch ex As Exception
-                ' A failure on one channel breaks into the debugger, then the loop goes on to the
-                ' next channel.
-                System.Diagnostics.Debugger.Break()
+                ' A failure on one channel is traced and breaks into an attached debugger, then the
+                ' loop goes on to the next channel.
+                System.Diagnostics.Trace.WriteLine("Channel " & i & ": " & ex.ToString())
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             End Try
         Next
 
