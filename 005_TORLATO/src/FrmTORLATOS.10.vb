@@ -216,6 +216,7 @@ Partial Public Class FrmTORLATOS
                 fNewValue = Convert.ToSingle(sNewValue) ' this value from text box
                 Dim fpValue As Single
                 fpValue = fNewValue
+                Dim bWasChanged As Boolean = sender.backcolor.Equals(Color.LightGray)
                 If fpValue <> OldValue Then
                     sender.backcolor = Color.LightGray
                     sender.Forecolor = Color.Black
@@ -226,15 +227,15 @@ Partial Public Class FrmTORLATOS
                     Else
                         sSTR = cData_not_changed
                     End If
-                    ' Each changed field adds 10 to the progress maximum, and a return to the old
+                    ' Each changed field adds 10 to the progress maximum once, and a return to the old
                     ' value takes 10 off.
-                    ProgressBar_max = ProgressBar_max + 10
+                    If Not bWasChanged Then ProgressBar_max = ProgressBar_max + 10
                 Else
                     sSTR = cData_not_changed
                     Data1_are_changed_Flag = False
                     sender.backcolor = StartSender_BackColor
                     sender.Forecolor = StartSender_ForeColor
-                    ProgressBar_max = ProgressBar_max - 10
+                    If bWasChanged Then ProgressBar_max = ProgressBar_max - 10
                 End If
                 toolTip1.SetToolTip(sender, sSTR)
                 Are_data_changed()
@@ -397,13 +398,18 @@ Partial Public Class FrmTORLATOS
                     F_SEL_PRT.Refresh()
 
                     ' "t" is sent once, then "x" is repeated until the board reports the exit,
-                    ' prints an "ms=" line or echoes "x". The loop ends only on one of these
-                    ' replies or on an exception.
+                    ' prints an "ms=" line or echoes "x". The loop ends on one of these
+                    ' replies, when the mode's exit timeout has passed or on an exception.
                     m_CommPort.WriteCOM("t")
                     Thread.Sleep(iDelay)
 
-
+                    Dim iStartTick As Integer = Environment.TickCount
                     While True
+                        If Environment.TickCount - iStartTick > iExitTimeout Then
+                            lblErrMessage.Visible = False
+                            ProgressBar1.Visible = False
+                            Exit While
+                        End If
                         m_CommPort.WriteCOM("x")
                         If A2D_WGT_Flag Then
                             lblErrMessage.Text = csRS485Please_Wait0
