@@ -13,7 +13,7 @@ Partial Public Class FrmTORLATOS
 
         End If
 
-        If zast.ProgressBar1.Value + add_x > zast.ProgressBar1.Maximum Then
+        If zast.ProgressBar1.Value + add_x >= zast.ProgressBar1.Maximum Then
             zast.ProgressBar1.Value = zast.ProgressBar1.Maximum
             ' The splash bar is hidden once it reaches full.
             zast.ProgressBar1.Visible = False
