@@ -21,11 +21,11 @@ Partial Public Class FrmTORLATOS
             i_FiLL_by_Start = 2
         End If
 
-        ' A red LBLWork after the read leads to writing 2 to the board and setting
-        ' DefaultParamFlag, whatever option was just checked.
+        ' A red LBLWork after the read leads to writing the option just checked to the board and
+        ' setting DefaultParamFlag.
         If LBLWork.ForeColor.Equals(Color.Red) Then
             DefaultParamFlag = True
-            Write_ELRELIO_WIM("W1081" & vbCr & "2" & vbCr, LBLWork, "0", Receive_Buffer1)
+            Write_ELRELIO_WIM("W1081" & vbCr & Format(i_FiLL_by_Start, "0") & vbCr, LBLWork, "0", Receive_Buffer1)
             ' Each write is followed by a cSR200 ms pause before the next command. This blocks the
             ' UI thread.
             Thread.Sleep(cSR200)
