@@ -609,7 +609,7 @@ Partial Public Class FrmTORLATOS
 
         Catch ex As System.Exception
             ' A non-numeric entry ends here and the function returns False.
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
         End Try
 
     End Function
