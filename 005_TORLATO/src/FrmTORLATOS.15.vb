@@ -286,7 +286,6 @@ Partial Public Class FrmTORLATOS
         End If
         If New_baudRate_Flag = True Then
             e.Cancel = True
-            Stop
             Exit Sub
         End If
 
