@@ -49,10 +49,11 @@ Partial Public Class FrmTORLATOS
     Private Function Get_LanroBex_Status() As String
         Dim i As Integer, strResult As String
         strResult = ""
-        For i = 1 To 4
-            ' One character per output, OUTSTR(1) first.
+        For i = 4 To 1 Step -1
+            ' One character per output, OUTSTR(4) first, as Show_Outputs_Status reads it.
             If OUTSTR(i).LanroBexOutput.Checked Then strResult = strResult & "1" Else strResult = strResult & "0"
         Next
+        Return strResult
 
     End Function
 
@@ -162,7 +163,7 @@ Partial Public Class FrmTORLATOS
             txtRS485address.BackColor = System.Drawing.Color.White
             txtRS485address.ForeColor = GrCommunication.ForeColor
         End If
-        txtRS485address.Visible = False
+        If Not IsNumeric2(s) Then txtRS485address.Visible = False
     End Sub
     Private Sub txtRS485address_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtRS485address.TextChanged
         Txt_box_Changed(sender, i_RS485_address_Min, i_RS485_address_Max, i_RS485_address)
@@ -198,6 +199,7 @@ Partial Public Class FrmTORLATOS
             Case "2"
             Case "3"
             Case Else
+                s = "1"
                 cbxSetPointIndex.Text = "1"
 
         End Select
@@ -289,7 +291,7 @@ again:
                 End If
             Catch ex As Exception
                 DoStop()
-                Activate485_adress = True
+                Activate485_adress = False
                 Exit Function
             End Try
 
