@@ -76,12 +76,11 @@ Partial Public Class FrmTORLATOS
         Else
             ' The button text is hidden until the reconnect succeeds, when Do_Suspend_Resune sets
             ' the color back to black.
-            btnSuspendResume.ForeColor = btnSuspendResume.BackColor
-            btnSuspendResume.Text = csSuspend
-
-            ' Without the correct password the label changes to Suspend but the port is not
+            ' Without the correct password the label stays Resume and the port is not
             ' reopened.
             If ParamLockPW.Flag_PARAM_LOCK_CORRECT_PW Then
+                btnSuspendResume.ForeColor = btnSuspendResume.BackColor
+                btnSuspendResume.Text = csSuspend
                 Port_Stop_Flag = False
                 Port_Cont_Flag = True
             End If
@@ -172,7 +171,7 @@ Partial Public Class FrmTORLATOS
             MinMaxLimitationTypeBRD = txtMinMaxLimitationType.Text
 
         Catch ex As Exception
-            Stop
+            System.Diagnostics.Debug.WriteLine(ex.Message)
         End Try
 
     End Sub
@@ -293,6 +292,7 @@ Partial Public Class FrmTORLATOS
                 ' before any file or controller write.
                 Save_all_parameters_Flag2 = (txtLibName.Text.IndexOf("$") >= 0)
                 If Save_all_parameters_Flag2 Then         ' Exit because Save_to_Board when File is coorupted
+                    Save_all_parameters_Flag2 = False
                     Save_Board_Flag = False
                     Exit Sub
                 End If
@@ -327,7 +327,9 @@ Partial Public Class FrmTORLATOS
                                 ' Do nothing
                             Else
 
-                                Stop
+                                ParamLockPW.Update_PW_Timeout()
+                                MessageBox.Show("File:" & ControlChars.NewLine & sFull_Library_File_name & ControlChars.NewLine & "could not be checked (" & sTmp & ").", cAttention, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                                ParamLockPW.Update_PW_Timeout()
                             End If
                         Else
                             Save_Filling_2_Library(sTmp)
