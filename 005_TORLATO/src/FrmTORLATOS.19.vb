@@ -211,7 +211,7 @@ Partial Public Class FrmTORLATOS
             fMaximumLoad = CSng(txtWork.Text)
             Init_Max_weights_limit2()
         Catch excep As Exception
-            Stop
+            Calib_Wrong = True
         End Try
 
         ' The message is shown before End_Application so the user sees why the program closes.
@@ -496,7 +496,8 @@ Partial Public Class FrmTORLATOS
                     MenuSR17578.Enabled = False
             End Select
         Catch excep As Exception
-            Write_LCIC_WIM("W115" & vbCr & 115200 & vbCr, LBLWork, "0", answer)
+            MenuSR17578.Checked = True
+            MenuSR17578.Enabled = False
         End Try
         Me.Focus()
     End Sub
@@ -728,15 +729,15 @@ Partial Public Class FrmTORLATOS
             ind3 = tmp_answ.IndexOf(vbCr)
             If ind3 >= 0 Then
                 ' The second CR is used as the end only when it is at index 10 or more; otherwise
-                ' the first CR's index is kept as the length.
+                ' no value is taken.
                 If ind3 >= 10 Then
                     ind = ind3
                 Else
-
+                    ind = 0
                 End If
 
             Else
-
+                ind = 0
             End If
         End If
 
