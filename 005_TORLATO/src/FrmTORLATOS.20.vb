@@ -91,7 +91,7 @@ Partial Public Class FrmTORLATOS
 
         iFirstRS485Address = iFirstRS485Address
         iPrev_RS485Address = iFirstRS485Address
-        Dim iSelectedRS485Address As Integer
+        Dim iSelectedRS485Address As Integer = -1
         Dim MenuItemIndex As Integer = 0
         ' The 64 list entries map to addresses 1 to 64 (index m is address m+1). Menu items are
         ' made only for checked ones, in address order.
@@ -515,7 +515,7 @@ repeat_Send_Command:
 
                     End If
                 Else
-                    Exit While
+                    Return 1
                 End If
             End While
         Catch ex As Exception
