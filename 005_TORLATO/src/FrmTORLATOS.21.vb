@@ -57,6 +57,7 @@ Partial Public Class FrmTORLATOS
         GrMachines.Visible = True
         GrPorts.Visible = True
         LoadDataForListBox()
+        ListboxGroup.Items.Clear()
 
         For i = 1 To iTotalNumberOfMachines
             ListboxGroup.Items.Add(Machine(i).MachineName)
@@ -100,6 +101,7 @@ Partial Public Class FrmTORLATOS
         GrPorts.Visible = True
 
         LoadDataForListBox()
+        ListboxGroup.Items.Clear()
 
         For i = 1 To iTotalNumberOfMachines
             ListboxGroup.Items.Add(Machine(i).MachineName)
@@ -237,16 +239,18 @@ Partial Public Class FrmTORLATOS
                     'i-th Machine
                     Machine(i) = New MachinePortsList(Machine_Name, PortsNumber - 1, iPortListTemp)
 
-                    ' i advances for every machine block, so a block with no ports leaves its
-                    ' Machine slot unassigned, and the total is the index of the last block that
-                    ' had ports.
+                    ' i is stepped back for a block with no ports, so the Machine slots stay
+                    ' contiguous and the total is the number of blocks that had ports.
                     iTotalNumberOfMachines = i
+                Else
+                    i = i - 1
                 End If
 
             Loop
 
             FileClose(ReadFileNumber)
         Catch ex As Exception
+            FileClose(ReadFileNumber)
             DoStop()
         End Try
 
@@ -464,7 +468,11 @@ Partial Public Class FrmTORLATOS
                     m_CommPort.Close()
                     CurrRS485Address = CurrentAddress
                     iFirstRS485Address = CurrRS485Address
-                    End
+                    ChkGroup.Checked = False
+                    GrGroup.Visible = False
+                    PARAM_UseAllMachineCard = 0
+                    Are_All_RS485_Boards_inGroup_With_TheSameVersion = "-1"
+                    Exit Function
                     Continue Do
                 End If
 
@@ -544,7 +552,9 @@ Partial Public Class FrmTORLATOS
 
         Fin_All:
         m_CommPort.Close()
-        ' m_LCICPort still holds the last port in the list here, so these apply to that port.
+        ' The port in use before the loop is restored here, so these apply to that port.
+        m_LCICPort = CurrentPort
+        m_CommPort.Port = CurrentPort
         SaveToBoard_WIM_Parameters()
         Do_Board_Reset(iBaudRateCur)
         ' A bar still at 0 is bumped to 10 with the wait message shown; otherwise it is filled
@@ -571,7 +581,7 @@ Partial Public Class FrmTORLATOS
             .Controls.Add(TxtStabilizationTime)
             .Controls.Add(LBLUnitStabilizationTime)
             .Controls.Add(LBLStabilizationTime)
-            .Controls.Add(TxtStabilizationTime)
+            .Controls.Add(txtStableDeltaWeight)
             .Controls.Add(LBLUnitStableDeltaWeight)
             .Controls.Add(LBLStableDeltaWeight)
 
