@@ -549,7 +549,7 @@ get_Recponse:
         Try
             Read_FILL_OUTPUT4_Parameters()
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            DoStop()
         End Try
 
         Do_ToolTips_for_Output4()
