@@ -61,9 +61,9 @@ Partial Public Class FrmTORLATOS
 
         Dim arrAns(15) As String
 
-        ' Command numbers above 10 are matched over their full length, smaller ones only against
+        ' Command numbers from 10 up are matched over their full length, smaller ones only against
         ' the first character of the reply. A non-numeric R_command_number throws here.
-        If CDbl(R_command_number) > 10 Then
+        If CDbl(R_command_number) >= 10 Then
             kR = R_command_number.Length
         Else
             kR = 1
@@ -111,6 +111,7 @@ ALRIGHT4:
                         iTryNumberOvf = iTryNumberOvf + 1
                         If iTryNumberOvf > 10 Then
                             MessageBox.Show("LastCRcounter " & iTryNumberOvf, "", MessageBoxButtons.OK) ' for debugging
+                            Exit Do
                         Else
                             Delay(10)
                             GoTo READ_AGAIN3
