@@ -50,8 +50,11 @@ Partial Public Class FrmTORLATOS
                     ' it.
                     FileOpen(iFileHandle, sFullLibraryName, OpenMode.Input, OpenAccess.Default)
                     Dim sLineFromFile As String = ""
-                    sLineFromFile = LineInput(iFileHandle)
-                    FileClose(iFileHandle)
+                    Try
+                        sLineFromFile = LineInput(iFileHandle)
+                    Finally
+                        FileClose(iFileHandle)
+                    End Try
 
                     ParamLockPW.Update_PW_Timeout()
                     Dim inission As DialogResult = MessageBox.Show( _
