@@ -649,6 +649,7 @@ Partial Public Class FrmTORLATOS
             CurSpeedSelected = True
         End If
         Board_Param_Is_Default(8) = CurSpeedSelected
+        CurSpeedSelected = False
 
         Master_M_Form.Read_LCIC_WIM3(sR11_Time_CH(CurChan), sA11_Time_CH(CurChan), LBLWork, cFormat_DateTime, sRetData)
         If IsNumeric2(sRetData) Then
