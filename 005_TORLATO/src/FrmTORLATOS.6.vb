@@ -109,7 +109,7 @@ Partial Public Class FrmTORLATOS
             Driver_TYPE = "COM"
         End If
 
-        Driver_TYPE = "llll"
+
 
 
         Select Case Driver_TYPE
@@ -575,6 +575,7 @@ Loop_All_PORTS:
                 ssWinDirPath = ssWinDirPath + "0"
             Next
 
+            iBufferSize = ssWinDirPath.Length
             GetWindowsDirectory(ssWinDirPath, iBufferSize)
 
             Legt = ssWinDirPath.IndexOf(ChrW(0))
