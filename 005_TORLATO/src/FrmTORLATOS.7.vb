@@ -256,6 +256,7 @@ SendVcommand:
                         GoTo enh_lcic_Try
                     Else
                         MsgBox("Could not open " & port & " port. Try to reset the controller.", 0, Me.Text)
+                        m_CommPort.Close()
                         Return False
                     End If
                 Else
@@ -456,7 +457,7 @@ SendVcommand:
         End If
         OptSenColor = LBLWork.BackColor
         If OptSenColor.Equals(System.Drawing.Color.Yellow) Then
-            ChkOpticSensorInUse.BackColor = GrOpticSensor.BackColor
+            ChkOpticSensorInUse.BackColor = LBLWork.BackColor
             ChkOpticSensorInUse.ForeColor = LBLWork.ForeColor
         Else
             ChkOpticSensorInUse.BackColor = GrOpticSensor.BackColor
