@@ -164,7 +164,7 @@ Partial Public Class FrmTORLATOS
 
 	'Constants should be defined public, as in bas-file
 	Public Const cR356_REAL_NumberOfChannels As String = "R356" & cChar13
-	Public Const cW356_REAL_NumberOfChannels As String = "R356" & cChar13
+	Public Const cW356_REAL_NumberOfChannels As String = "W356" & cChar13
 	Public Const cChanBase As Integer = 1000
 
 	'Board Parameters; True - means that it's Board's default value
