@@ -394,7 +394,7 @@ INVALID_DATA1:
                 Application.DoEvents()
 
             Next cntr
-            Master_M_Form.Flag_Are_Data_Changed = True
+            If Has_not_changed Then Master_M_Form.Flag_Are_Data_Changed = True
             Are_data_changed = Has_not_changed
         Catch ex As System.Exception
             ' no code is required
