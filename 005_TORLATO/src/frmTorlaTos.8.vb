@@ -35,6 +35,7 @@ Partial Public Class FrmTORLATOS
       txt_CATCH_W_StartByReSet = -1
       txt_Fill_W_StartByReSet = -1
       i_WIM_PARAM40_D = -1
+      i_WIMStartByReSet_BRD = -1
 
 
     End If
@@ -434,7 +435,7 @@ Partial Public Class FrmTORLATOS
 
     Dim Normal_Response As String
     Dim i As Integer, jp As Integer, k2 As Integer, iE As Integer, ii As Integer
-    Dim kR As Integer, iCow As Integer, iRes As Integer
+    Dim kR As Integer, iCow As Integer, iRes As Integer, iCowTry As Integer
     Dim tmp_Param_address As String
     Dim S_command As String
 
@@ -450,8 +451,8 @@ Partial Public Class FrmTORLATOS
     End If
 
     ' k2 is the length of the address echo at the start of the response: "941" gives 3, while
-    ' addresses up to 10 count as 1 character.
-    If CInt(tmp_Param_address) > 10 Then k2 = 2 : k2 = tmp_Param_address.Length Else k2 = 1
+    ' addresses below 10 count as 1 character.
+    If CInt(tmp_Param_address) >= 10 Then k2 = 2 : k2 = tmp_Param_address.Length Else k2 = 1
 
     Normal_Response = ""
 
@@ -599,8 +600,8 @@ Go_NExt1:
       MessageBox.Show("Controller is buzy in Cow-mode", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
       Exit Sub
     End If
-    iCow = iCow + 1
-    If iCow >= 10 Then
+    iCowTry = iCowTry + 1
+    If iCowTry >= 10 Then
       iRes = Exit_From_XXX_mode(sResponse, "Wim-mode")
       If iRes = 1 Then
         GoTo Repeat_again
