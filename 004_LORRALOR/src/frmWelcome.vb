@@ -95,7 +95,7 @@ Partial Public Class frmWelcome
     End Sub
 
     Private Sub LBLClick_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LBLClick.MouseDown
-        Flag_GoTo_Cont = True
+        If TimerCounter > 3 Then Flag_GoTo_Cont = True
 
     End Sub
 
