@@ -40,8 +40,8 @@ Partial Public Class frm_LCIC_4CH_CALIB
         End If
 
         ' CharCntr is the number of echoed address characters the reply must start with: "R1005" +
-        ' CR gives "1005" and 4, while addresses up to 10 use 1.
-        If CInt(iAddr_iFrom1) > 10 Then
+        ' CR gives "1005" and 4, while addresses below 10 use 1.
+        If CInt(iAddr_iFrom1) >= 10 Then
             CharCntr = 2
             CharCntr = iAddr_iFrom1.Length
         Else
