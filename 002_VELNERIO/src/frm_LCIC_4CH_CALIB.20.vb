@@ -211,6 +211,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 
         ' Slot 8 records whether the date was defaulted.
         Board_Param_Is_Default(8) = Flag_Default_Param
+        Flag_Default_Param = False
 
         ' HH:mm
         Read_LCIC_WIM3(sR11_Time_CH(CurChan), sA11_Time_CH(CurChan), LbLTime, "0000000", Words)
@@ -235,8 +236,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             LbLTime.Text = CStr(100 * Now.Hour + Now.Minute Mod 100)
             Flag_Default_Param = True
         End If
-        ' The flag is never reset after the date check, so slot 11 is True when either the date or
-        ' the time fell back to a default.
+        ' Slot 11 records whether the time was defaulted.
         Board_Param_Is_Default(ciFlag_StartZeroNLSAStatus) = Flag_Default_Param
     End Sub
 
