@@ -168,6 +168,14 @@ Public Class TorlatoJobTests
         Assert.True(m._OptFillingBy_1.Checked)
     End Sub
 
+    <Fact>
+    Public Sub Job3_a_setpoint_index_typed_out_of_1_to_3_goes_back_to_setpoint_1()
+        Dim m As FrmTORLATOS = Start_Program(1)
+        m.cbxSetPointIndex.Text = "5"
+        Assert.Equal("1", m.cbxSetPointIndex.Text)
+        Assert.True(m.txtSetpoint1.Visible)
+    End Sub
+
     ''' <summary>The card type in the "V" reply picks the layout (WIM and Fill: Job1).</summary>
     <Theory, InlineData(2, "GrCowParam"), InlineData(4, "btnLiW_Information"), InlineData(6, "ChkOpticSensorInUse"), InlineData(7, "txtRangeSize")>
     Public Sub The_card_type_picks_the_layout(ByVal iType As Integer, ByVal sShown As String)
