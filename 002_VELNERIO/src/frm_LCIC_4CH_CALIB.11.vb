@@ -238,30 +238,30 @@ Partial Public Class frm_LCIC_4CH_CALIB
         End If
     End Function 'Expected_Weight
 
-    Private Function Get_Date_as_Month_DD_Year(ByVal DDMMYY As Integer) As String
+    Private Function Get_Date_as_Month_DD_Year(ByVal MMDDYY As Integer) As String
         ' * Slide 6 [For this slide and all future slides, the date should be in the form month_dd_yyyy]
 
-        Dim ssssDDMMYY As String
+        Dim ssssMMDDYY As String
 
-        ssssDDMMYY = CStr(DDMMYY)
+        ssssMMDDYY = CStr(MMDDYY)
         ' Values of 10000 or less are returned as their plain digits.
-        If (DDMMYY > 10000) Then
+        If (MMDDYY > 10000) Then
 
-            Dim iMM As Integer
             Dim iDay As Integer
+            Dim iMonth As Integer
             Dim ip As Integer
 
 
-            ' The split for 150324 is: iMM = 3 (digits 3–4), iDay = 15 (the leading part), and
-            ' year 2000 + 24 = 2024.
-            iMM = CInt(Left_VB7((Right_VB7(ssssDDMMYY, 4)), 2))
+            ' The split for 31524 is: iDay = 15 (digits 3–4 from the right), iMonth = 3 (the leading
+            ' part), and year 2000 + 24 = 2024.
+            iDay = CInt(Left_VB7((Right_VB7(ssssMMDDYY, 4)), 2))
 
 
-            iDay = CInt(DDMMYY / 10000)
-            ip = CInt(2000 + CDbl(Right_VB7(ssssDDMMYY, 2)))
-            ssssDDMMYY = MonthName(iDay) & " " & iMM & ", " & CStr(ip)
+            iMonth = CInt(MMDDYY / 10000)
+            ip = CInt(2000 + CDbl(Right_VB7(ssssMMDDYY, 2)))
+            ssssMMDDYY = MonthName(iMonth) & " " & iDay & ", " & CStr(ip)
         End If
-        Return (ssssDDMMYY)
+        Return (ssssMMDDYY)
     End Function
     Private Function Get_Time_as_HH_mm(ByVal HH_mm As Integer) As String
 

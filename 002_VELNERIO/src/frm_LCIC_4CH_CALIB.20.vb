@@ -262,18 +262,18 @@ Partial Public Class frm_LCIC_4CH_CALIB
         End Try
     End Function
 
-    Function GetDateAsDD_MM_YYYY(ByVal DDMMYYYY As Integer) As String
+    Function GetDateAsDD_MM_YYYY(ByVal MMDDYY As Integer) As String
         Dim mmm_str() As String = {"_", "Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec", "Jun"}
         Dim strOut As String
 
         Try
-            Dim YYYY As Integer = DDMMYYYY Mod 100
-            Dim MM As Integer = ((DDMMYYYY - YYYY) / 100) Mod 100
+            Dim YYYY As Integer = MMDDYY Mod 100
+            Dim DD As Integer = ((MMDDYY - YYYY) / 100) Mod 100
 
-            Dim DD As Integer = DDMMYYYY Mod 10000
-            DD = (DDMMYYYY - MM) / 10000
+            Dim MM As Integer = MMDDYY Mod 10000
+            MM = (MMDDYY - DD) / 10000
 
-            strOut = CStr(MM) & "-" & mmm_str(DD) & "-" & CStr(2000 + YYYY)
+            strOut = CStr(DD) & "-" & mmm_str(MM) & "-" & CStr(2000 + YYYY)
 
             Return strOut
         Catch err As Exception

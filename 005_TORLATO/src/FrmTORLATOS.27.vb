@@ -9,20 +9,20 @@ Partial Public Class FrmTORLATOS
 
 #Region "FrmTORLATOS"
 
-    Public Function GetDateAsDD_MM_YYYY(ByVal DDMMYYYY As Integer) As String
+    Public Function GetDateAsDD_MM_YYYY(ByVal MMDDYY As Integer) As String
         Dim sDDMMYYYY As String
         Dim sMonth() As String = {"_", "Jan", "Feb", "Mar", "Apr", "May", _
         "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec", "Jun"}
         Dim iYear As Integer
-        Dim iMonth As Integer
         Dim iDay As Integer
+        Dim iMonth As Integer
         ' If any step throws, the function returns Nothing.
         Try
-            iYear = DDMMYYYY Mod (100)
-            iMonth = CInt((DDMMYYYY - iYear) / 100 Mod 100)
-            iDay = DDMMYYYY Mod 10000
-            iDay = CInt((DDMMYYYY - iMonth) / 10000)
-            sDDMMYYYY = iMonth.ToString & "-" & sMonth(iDay) & "-" & (2000 + iYear).ToString
+            iYear = MMDDYY Mod (100)
+            iDay = CInt((MMDDYY - iYear) / 100 Mod 100)
+            iMonth = MMDDYY Mod 10000
+            iMonth = CInt((MMDDYY - iDay) / 10000)
+            sDDMMYYYY = iDay.ToString & "-" & sMonth(iMonth) & "-" & (2000 + iYear).ToString
             GetDateAsDD_MM_YYYY = sDDMMYYYY
         Catch ex As Exception
             Debugger.Break()
