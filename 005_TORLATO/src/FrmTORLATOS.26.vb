@@ -620,7 +620,7 @@ Partial Public Class FrmTORLATOS
 
     Public Sub ReadDateTimeCalib(ByVal CurChan As Integer)
 
-        Dim CurSpeedSelected As Boolean = False
+        Dim Flag_Default_Param As Boolean = False
         Dim sRetData As String
         Const cFormat_DateTime As String = "0000000"
         Dim fTime As Single
@@ -638,18 +638,18 @@ Partial Public Class FrmTORLATOS
                     LbLDate_Text(CurChan) = cSR10000 * Now.Month + 100 * Now.Day + Now.Year Mod 100
                     ' Marks the value as taken from the PC clock, not the board; it is stored in
                     ' Board_Param_Is_Default.
-                    CurSpeedSelected = True
+                    Flag_Default_Param = True
                 End If
             Catch ex As Exception
                 LbLDate_Text(CurChan) = cSR10000 * Now.Month + 100 * Now.Day + Now.Year Mod 100
-                CurSpeedSelected = True
+                Flag_Default_Param = True
             End Try
         Else
             LbLDate_Text(CurChan) = cSR10000 * Now.Month + 100 * Now.Day + Now.Year Mod 100
-            CurSpeedSelected = True
+            Flag_Default_Param = True
         End If
-        Board_Param_Is_Default(8) = CurSpeedSelected
-        CurSpeedSelected = False
+        Board_Param_Is_Default(8) = Flag_Default_Param
+        Flag_Default_Param = False
 
         Master_M_Form.Read_LCIC_WIM3(sR11_Time_CH(CurChan), sA11_Time_CH(CurChan), LBLWork, cFormat_DateTime, sRetData)
         If IsNumeric2(sRetData) Then
@@ -661,17 +661,17 @@ Partial Public Class FrmTORLATOS
                 Else
                     ' 100 * hour + minute; 14:05 gives 1405.
                     LbLTime_Text(CurChan) = 100 * Now.Hour + Now.Minute Mod 100
-                    CurSpeedSelected = True
+                    Flag_Default_Param = True
                 End If
             Catch ex As Exception
                 LbLTime_Text(CurChan) = 100 * Now.Hour + Now.Minute Mod 100
-                CurSpeedSelected = True
+                Flag_Default_Param = True
             End Try
         Else
             LbLTime_Text(CurChan) = 100 * Now.Hour + Now.Minute Mod 100
-            CurSpeedSelected = True
+            Flag_Default_Param = True
         End If
-        Board_Param_Is_Default(cN11_Time) = CurSpeedSelected
+        Board_Param_Is_Default(cN11_Time) = Flag_Default_Param
     End Sub
 
     Public Function GetTimeAsHH_mm(ByVal HH_mm As Integer) As String

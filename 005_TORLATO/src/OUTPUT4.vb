@@ -365,7 +365,7 @@ INVALID_DATA1:
         Try
 
 
-            Dim Has_not_changed As Boolean = False
+            Dim Has_changed As Boolean = False
 
             If Me.Visible = False Then Exit Function
 
@@ -381,21 +381,21 @@ INVALID_DATA1:
             ' if data was changed is to check the color...
             ' if data was changed the changed control's color is light gray
 
-            Has_not_changed = False
+            Has_changed = False
             Dim cntr As Control
 
             For Each cntr In Coll_OUT4
                 If cntr.BackColor.Equals(System.Drawing.Color.LightGray) Or _
                     cntr.BackColor.Equals(System.Drawing.Color.Yellow) Then
-                    Has_not_changed = True
+                    Has_changed = True
                     Do_mm_button_Enabled(Master_M_Form.btnSaveToBoard, True)
                     Exit For
                 End If
                 Application.DoEvents()
 
             Next cntr
-            If Has_not_changed Then Master_M_Form.Flag_Are_Data_Changed = True
-            Are_data_changed = Has_not_changed
+            If Has_changed Then Master_M_Form.Flag_Are_Data_Changed = True
+            Are_data_changed = Has_changed
         Catch ex As System.Exception
             ' no code is required
         End Try
