@@ -6,7 +6,7 @@ Imports LORRALOR
 Imports DRALARIX
 
 ''' <summary>
-''' Issue 8's jobs: the car hunter started as My.Application starts it (main window, splash, port
+''' Jobs: the car hunter started as My.Application starts it (main window, splash, port
 ''' dialog, RS-485 dialog), in a run folder of its own with the controller stand-in behind COM3
 ''' and the wheel loads in its load file (100 counts = 1 kg above 100000; threshold 20 kg). The
 ''' user's steps are clicks and keys on the program's own controls; a message box is answered by

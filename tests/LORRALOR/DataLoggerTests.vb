@@ -5,7 +5,7 @@ Imports Xunit
 Imports LORRALOR
 
 ''' <summary>
-''' Issue 5's jobs: the data logger started as My.Application starts it, on the port remembered in
+''' Jobs: the data logger started as My.Application starts it, on the port remembered in
 ''' "..\LastPortConfig.txt", with the controller stand-in behind COM3 in a run folder of its own
 ''' (the current folder and Appldir); plus the rules the jobs rest on. No path here reaches a
 ''' message box.
@@ -120,7 +120,7 @@ Public Class DataLoggerTests
         Assert.Equal("Not logging, last log: " & Path.GetFileName(Directory.GetFiles(mRun, "DataLog_*.txt").Single()), master.LbLLogState.Text)
     End Sub
 
-    ''' <summary>Issue 15: "Inside" / "Outside" chosen in the parameters while logging (50 kg, range 20..80).</summary>
+    ''' <summary>"Inside" / "Outside" chosen in the parameters while logging (50 kg, range 20..80).</summary>
     <Fact>
     Public Sub Job2_a_rule_chosen_while_logging_marks_from_the_next_sample_on()
         Dim master As FrmDataLogger = Start_Program(105000)

@@ -8,7 +8,7 @@ Public Class PortDialogCollection
 End Class
 
 ''' <summary>
-''' Issue 4's jobs: the program started as My.Application starts it (main window, then the port
+''' Jobs: the program started as My.Application starts it (main window, then the port
 ''' dialog), each test in its own run folder (the current folder, where the COM&lt;n&gt; links are and
 ''' "..\LastPortConfig.txt" is kept) with the controller stand-in behind a pty. The user's steps
 ''' run from a timer in the dialog's wait loop. No path here reaches a message box.
@@ -117,7 +117,7 @@ Public Class PortDialogTests
         End Using
     End Sub
 
-    ''' <summary>Issue 15: a port the main window refuses as no LCIC-4CH leaves the list, and the next click is tried.</summary>
+    ''' <summary>A port the main window refuses as no LCIC-4CH leaves the list, and the next click is tried.</summary>
     <Fact>
     Public Sub Job1_after_a_port_that_is_no_LCIC_4CH_the_next_pick_is_tried()
         Dim sListed As String = ""
@@ -251,7 +251,7 @@ Public Class PortDialogTests
         Return master.LBLCurWgt.Text = w
     End Function
 
-    ''' <summary>Issue 21: the right-click menu switches the logger to the card picked; a card off the bus leaves the one in use.</summary>
+    ''' <summary>The right-click menu switches the logger to the card picked; a card off the bus leaves the one in use.</summary>
     <Fact>
     Public Sub Job6_the_address_menu_switches_the_logger_to_the_card_picked()
         Using link As New ControllerLink(3, "--bus", "3,5"), user As Timer = ControllerLink.Address_Window_User()

@@ -6,7 +6,7 @@ Imports TORLATO
 Imports L = LORRALOR.GlobalConsts
 
 ''' <summary>
-''' Issue 9's jobs: the settings editor started as My.Application starts it (OnCreateMainForm, then
+''' Jobs: the settings editor started as My.Application starts it (OnCreateMainForm, then
 ''' the main window's first Activated), on the port remembered in "..\LastPortConfig.txt", with the
 ''' controller stand-in behind COM3 in a run folder of its own. The user's clicks on the splash and
 ''' the channel dialog come from a timer; the main loop runs from its own timer. Where the

@@ -3,8 +3,8 @@ Imports TORLATO
 Imports Tests.TorlatoJobTests
 
 ''' <summary>
-''' Issue 18's jobs: the first Save on a Fill card, and keys and typing that reach the main window
-''' (issues 23 and 24: saves after Ctrl+L and after Advanced edits),
+''' Jobs: the first Save on a Fill card, and keys and typing that reach the main window
+''' (saves after Ctrl+L and after Advanced edits),
 ''' from the program's start as TorlatoJobTests starts it. Keys go through the input path
 ''' (SendKeys: to the control that holds the focus, the form's KeyPreview first).
 ''' </summary>
@@ -54,7 +54,7 @@ Public Class TorlatoKeyTests
         Assert.True(CBool(Field("Save_Board_Flag")))
     End Sub
 
-    ''' <summary>Issue 23: Ctrl+L shows the language button with the missing files' line and hides both; an edit is then saved.</summary>
+    ''' <summary>Ctrl+L shows the language button with the missing files' line and hides both; an edit is then saved.</summary>
     <Fact>
     Public Sub Job4_after_Ctrl_L_twice_an_edit_enables_Save_and_Save_writes_it()
         Dim m As FrmTORLATOS = Start(3)
@@ -81,7 +81,7 @@ Public Class TorlatoKeyTests
     End Sub
 
     ''' <summary>
-    ''' Issue 24: the user edits Advanced's Delay again as soon as the first Save has read it back
+    ''' The user edits Advanced's Delay again as soon as the first Save has read it back
     ''' and the box can be edited, and saves again once Save is enabled: both values are written.
     ''' </summary>
     <Fact>
@@ -103,7 +103,7 @@ Public Class TorlatoKeyTests
         Assert.Equal("200", Board(309))
     End Sub
 
-    ''' <summary>Issue 24: Advanced edits taken back by its UnDo leave Save disabled; a click on it saves nothing, and a Setpoint edit is then written.</summary>
+    ''' <summary>Advanced edits taken back by its UnDo leave Save disabled; a click on it saves nothing, and a Setpoint edit is then written.</summary>
     <Fact>
     Public Sub Job5_after_Advanced_UnDo_Save_is_disabled_and_a_Setpoint_edit_is_written()
         Dim m As FrmTORLATOS = Start(1)

@@ -6,7 +6,7 @@ Imports L = LORRALOR.GlobalConsts
 Imports Tests.TorlatoJobTests
 
 ''' <summary>
-''' Issue 10's jobs 1-4: the setpoint, Output4, static-mode and simulator windows of the settings
+''' Jobs 1-4: the setpoint, Output4, static-mode and simulator windows of the settings
 ''' editor, started as TorlatoJobTests starts it; their reads and saves run in the main loop.
 ''' </summary>
 <Collection("PortDialog")>

@@ -7,7 +7,7 @@ Imports TORLATO
 Imports L = LORRALOR.GlobalConsts
 
 ''' <summary>
-''' The rules issue 9's jobs rest on, on the settings window as the program's start makes it (not
+''' The rules the jobs rest on, on the settings window as the program's start makes it (not
 ''' shown), with the controller stand-in behind COM61 in a run folder of its own: the range check
 ''' of a box and its colours, the reading of a register reply (also "unset"), and the two-step write.
 ''' </summary>

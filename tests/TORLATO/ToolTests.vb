@@ -7,7 +7,7 @@ Imports L = LORRALOR.GlobalConsts
 Imports Tests.TorlatoJobTests
 
 ''' <summary>
-''' Issue 10's tool windows (correction table, sensors, filling library, password, sort groups),
+''' The tool windows (correction table, sensors, filling library, password, sort groups),
 ''' each from the program's start as TorlatoJobTests starts it, with the controller stand-in behind
 ''' COM3 in a run folder of its own. Message boxes the program shows are answered from a timer.
 ''' </summary>

@@ -6,7 +6,7 @@ Imports V = VELNERIO.GlobalConsts
 Imports L = LORRALOR.GlobalConsts
 
 ''' <summary>
-''' Issue 6's jobs: the calibration wizard started as My.Application starts it (OnCreateMainForm,
+''' Jobs: the calibration wizard started as My.Application starts it (OnCreateMainForm,
 ''' then the main window's first Activated), on the port remembered in "..\LastPortConfig.txt",
 ''' with the controller stand-in behind COM3 in a run folder of its own. The user's clicks on the
 ''' splash, the channel dialog, the warning's OK and the message boxes come from a timer. The rules
@@ -37,7 +37,7 @@ Public Class VelnerioJobTests
         Assert.False(V.zast2.Visible)
     End Sub
 
-    ''' <summary>Issue 22: the port picked in the port dialog, the dialog is gone once the wizard is at step 1.</summary>
+    ''' <summary>The port picked in the port dialog, the dialog is gone once the wizard is at step 1.</summary>
     <Fact>
     Public Sub Job1_the_port_dialog_is_gone_at_step_1()
         mAskPort = True

@@ -8,7 +8,7 @@ Imports V = VELNERIO.GlobalConsts
 Imports L = LORRALOR.GlobalConsts
 
 ''' <summary>
-''' Issue 7's password, RS-485 address, suspend, language and all-channels jobs of the calibration
+''' The password, RS-485 address, suspend, language and all-channels jobs of the calibration
 ''' wizard, started as VelnerioJobTests starts it (OnCreateMainForm, then the first Activated) with
 ''' the controller stand-in behind COM3. A timer plays the user: the splash, the channel, the
 ''' warning's OK, the password window (the words of mWords, "|" between the words typed in turn;

@@ -6,7 +6,7 @@ Imports V = VELNERIO.GlobalConsts
 Imports L = LORRALOR.GlobalConsts
 
 ''' <summary>
-''' Issue 7's library, non-linear scale adjustment, fast digital calibration and staff tools, from
+''' The library, non-linear scale adjustment, fast digital calibration and staff tools, from
 ''' the wizard's start as VelnerioJobTests starts it (My.Application's OnCreateMainForm, the first
 ''' Activated, the user's clicks from a timer); the rules they rest on run on a wizard that has not
 ''' started. The library lists its files only under MONO_IOMAP=all (test.sh sets it).
