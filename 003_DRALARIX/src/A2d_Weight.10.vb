@@ -488,14 +488,14 @@ Partial Public Class A2d_Weight
         Dim ciAllowZeroExceedsRange As Integer = 170  ' = AllowChangeAZeroLimits
         Dim bAllowConditions As Boolean = False
         Dim sTmp As String = ""
-        Dim fMaxZero, fMinZero As String
+        Dim sMaxZero, sMinZero As String
 
-        fMaxZero = fAutoZeroMax1.ToString(Resolution_Format)
-        fMinZero = fAutoZeroMin1.ToString(Resolution_Format)
+        sMaxZero = fAutoZeroMax1.ToString(Resolution_Format)
+        sMinZero = fAutoZeroMin1.ToString(Resolution_Format)
         ' Only "Right" selects the channel 2 limits; any other value uses channel 1.
         If LeftOrRight = "Right" Then
-            fMaxZero = fAutoZeroMax2.ToString(Resolution_Format)
-            fMinZero = fAutoZeroMin2.ToString(Resolution_Format)
+            sMaxZero = fAutoZeroMax2.ToString(Resolution_Format)
+            sMinZero = fAutoZeroMin2.ToString(Resolution_Format)
         End If
 
         ' The Min/Max Zero range is used only when i329 equals 170 and i312 is 0. Every other
@@ -520,9 +520,9 @@ Partial Public Class A2d_Weight
 
         sTmp = "Error: The ‘" & StartOrZero & "’ request was rejected." & vbCrLf
         sTmp = sTmp & "Reason: The current " & LeftOrRight & " weight was out of the allowed range " & vbCrLf
-        sTmp = sTmp & "( " & fMinZero & " " & Cbx_Unit.Text & " –> " & fMaxZero & " " & Cbx_Unit.Text & ")." & vbCrLf
+        sTmp = sTmp & "( " & sMinZero & " " & Cbx_Unit.Text & " –> " & sMaxZero & " " & Cbx_Unit.Text & ")." & vbCrLf
         sTmp = sTmp & "This allowed range is defined by your " & vbCrLf
-        sTmp = sTmp & "Min. Zero (" & fMinZero & " " & Cbx_Unit.Text & ") and Max. Zero (" & fMaxZero & " " & Cbx_Unit.Text & ") parameters." & vbCrLf
+        sTmp = sTmp & "Min. Zero (" & sMinZero & " " & Cbx_Unit.Text & ") and Max. Zero (" & sMaxZero & " " & Cbx_Unit.Text & ") parameters." & vbCrLf
         Return sTmp
     End Function
 

@@ -323,18 +323,14 @@ again:
                 iCnt = iCnt + 1
                 Try
                     iBytes = m_CommPort.ReadCOM(220)
-                    sResponse = m_CommPort.InputStreamString
-                    ' A reply naming a mode means the controller already answers, so the address
-                    ' counts as active.
-                    If sResponse.IndexOf("-mode") > 0 Then
-                        Return True
-                    End If
                 Catch ex As Exception
-                    sResponse = m_CommPort.InputStreamString & ""
-                    If sResponse.IndexOf("-mode") > 0 Then
-                        Return True
-                    End If
                 End Try
+                sResponse = m_CommPort.InputStreamString & ""
+                ' A reply naming a mode means the controller already answers, so the address
+                ' counts as active; a read that timed out is judged by what did arrive.
+                If sResponse.IndexOf("-mode") > 0 Then
+                    Return True
+                End If
 
                 ' "OK" must appear after the first character. iCnt grows twice on each failed
                 ' pass, reaching 2, 4 and 6, so the third unanswered pass returns False.
