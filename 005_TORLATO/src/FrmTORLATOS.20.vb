@@ -680,6 +680,9 @@ repeat_Send_Command:
         Dim midiFile As String
         ' 2. check if the Range Size  has been changed?
         ' if yes --- save it to the Board
+        ' The main loop waits meanwhile: its weight and output requests would fall between the
+        ' write's address and value.
+        TimerMainLoop.Enabled = False
         If txtRangeSize.BackColor.Equals(Color.LightGray) Then
             ' A gray range size is saved to the board, read back, and the read-back value is kept
             ' as an integer.
@@ -689,6 +692,7 @@ repeat_Send_Command:
 
             GlobalConsts.RealArraySortRangeSize = CInt(txtRangeSize.Text)
         End If
+        TimerMainLoop.Enabled = True
 
         Me.Refresh()
         ' The port is closed before the sort-range form starts.
