@@ -236,10 +236,9 @@ Again101:
 
 
         Catch ex As Exception
+            FileSystem.FileClose(file_num)
             Print_Exceptions("Save_Calib_2_Library", ex.ToString)
             Throw
-        Finally
-            FileSystem.FileClose(file_num)
         End Try
     End Sub
 
