@@ -41,16 +41,16 @@ Public Class TorlatoKeyTests
     <Theory, InlineData(1), InlineData(3)>
     Public Sub Job2_Ctrl_D_asks_at_the_start_and_with_Save_focused_Enter_focuses_Save_after_an_edit_and_Space_saves(ByVal iType As Integer)
         Dim m As FrmTORLATOS = Start(iType)
-        Dim ask As Action = Sub() SendKeys.SendWait("^d")
+        Dim ask As Action = Sub() Press(m, "^d")
         Assert.Contains("default values", Answer("No", ask))
         Dim box As TextBox = If(iType = 1, m.txtSlowSpeedAmount, m.txtThreshold)
         box.Select()
         box.Text = "25"
-        SendKeys.SendWait("{ENTER}")
+        Press(m, "{ENTER}")
         Assert.True(m.btnSaveToBoard.Focused)
         Assert.Contains("default values", Answer("No", ask))
-        Assert.True(m.btnSaveToBoard.Focused)
-        SendKeys.SendWait(" ")
+        Assert.True(Until(Function() m.btnSaveToBoard.Focused, 5000))   ' once the window is active again
+        Press(m, " ")
         Assert.True(CBool(Field("Save_Board_Flag")))
     End Sub
 
@@ -58,19 +58,25 @@ Public Class TorlatoKeyTests
     <Fact>
     Public Sub Job4_after_Ctrl_L_twice_an_edit_enables_Save_and_Save_writes_it()
         Dim m As FrmTORLATOS = Start(3)
-        SendKeys.SendWait("^l")
+        Press(m, "^l")
         Assert.True(m.btnLang.Visible)
         Assert.Contains("Settings_Messages.txt", m.lblErrMessage.Text)
-        SendKeys.SendWait("^l")
+        Press(m, "^l")
         Assert.False(m.btnLang.Visible)
         m.txtThreshold.Select()
         m.txtThreshold.Text = "35"
-        SendKeys.SendWait("{ENTER}")
+        Press(m, "{ENTER}")
         Assert.True(m.btnSaveToBoard.Enabled And m.btnSaveToBoard.Focused)
-        SendKeys.SendWait(" ")
+        Press(m, " ")
         Assert.True(CBool(Field("Save_Board_Flag")))
         Assert.True(Until(Function() Not CBool(Field("Save_Board_Flag")), 60000))
         Assert.Equal("35", Board(1042))
+    End Sub
+
+    ''' <summary>The user's keys, typed once the main window is the active one again (keys go to the active window, and a message box just closed may leave none for a moment).</summary>
+    Private Shared Sub Press(ByVal m As Form, ByVal sKeys As String)
+        Assert.True(Until(Function() Form.ActiveForm Is m, 5000))
+        SendKeys.SendWait(sKeys)
     End Sub
 
     ''' <summary>The user's mouse click (xdotool) on a control; a disabled one ignores it. The pause after it keeps the next click from making a double click.</summary>
@@ -129,7 +135,7 @@ Public Class TorlatoKeyTests
         Dim m As FrmTORLATOS = Start(1)
         Click(m.ChkSave2Library)
         m.txtLibName.Select()   ' what a click into the box does
-        SendKeys.SendWait("Recipe")
+        Press(m, "Recipe")
         Assert.Contains("Recipe", m.txtLibName.Text)
         Assert.False(m.frm_Output4.Visible)
         Assert.Equal("3000", m.frm_Output4.txtOutput4onAfterEndFiLL.Text)
