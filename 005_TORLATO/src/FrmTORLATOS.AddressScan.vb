@@ -681,7 +681,9 @@ repeat_Send_Command:
         ' 2. check if the Range Size  has been changed?
         ' if yes --- save it to the Board
         ' The main loop waits meanwhile: its weight and output requests would fall between the
-        ' write's address and value.
+        ' write's address and value. A click taken during a pass (the port's waits pump events)
+        ' leaves the timer off, as that pass turns it on when it ends.
+        Dim bMainLoopTimerOn As Boolean = TimerMainLoop.Enabled
         TimerMainLoop.Enabled = False
         If txtRangeSize.BackColor.Equals(Color.LightGray) Then
             ' A gray range size is saved to the board, read back, and the read-back value is kept
@@ -692,7 +694,7 @@ repeat_Send_Command:
 
             GlobalConsts.RealArraySortRangeSize = CInt(txtRangeSize.Text)
         End If
-        TimerMainLoop.Enabled = True
+        TimerMainLoop.Enabled = bMainLoopTimerOn
 
         Me.Refresh()
         ' The port is closed before the sort-range form starts.
