@@ -196,6 +196,7 @@ Public Class Lab
             i = 0
 
             TableSz = CInt(Me.txtTableSizeUser.Text)
+            If Me.LbLWgtPoints(TableSz) Is Nothing Then Create_LbLWgtPoints(iSz)
 
             ' Segments start at point 0, but markers are placed only for 1 to TableSz, so marker 0
             ' stays hidden. With TableSz below 1 the loop is skipped and only a zero-length
@@ -316,7 +317,7 @@ Public Class Lab
 
         Catch ex As Exception
             ' Any parse or drawing error stops the rest of the graph here.
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
 
         End Try
 
@@ -375,6 +376,7 @@ Public Class Lab
         Init_Graph_Interface(300)
     End Sub
     Private Sub btnShowGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowGraph.Click
+        Flag_XXXX = True
         TimerPic.Enabled = True
     End Sub
     Public Function GetPicHWgt(ByVal fWgtCur As Single) As Single
@@ -479,8 +481,7 @@ Public Class Lab
     End Sub
 
     Private Sub TimerPic_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerPic.Tick
-        ' Only LocationChanged sets the flag, so enabling the timer draws nothing until the form
-        ' has moved.
+        ' LocationChanged and the show-graph button set the flag; the next tick draws once.
         If (Flag_XXXX) Then
             Create____Graph()
             Flag_XXXX = False

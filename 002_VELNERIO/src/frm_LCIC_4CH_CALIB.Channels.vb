@@ -42,7 +42,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             'Get byte nr 1
             iByteNumbers = m_CommPort.ReadCOM(5)
             If iByteNumbers <= 0 Then
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             Else
                 TotalString = m_CommPort.InputStreamString
                 TotalString = TotalString.Substring(0, iByteNumbers)
@@ -80,7 +80,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             'Get byte nr 1
             iByteNumbers = m_CommPort.ReadCOM(5)
             If iByteNumbers <= 0 Then
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             Else
                 TotalString = m_CommPort.InputStreamString
                 TotalString = TotalString.Substring(0, iByteNumbers)
@@ -95,7 +95,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 End If
             End If
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
         Return TotalString
 
@@ -153,7 +153,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             m_CommPort.WriteCOM("!")
             iByteNumbers = m_CommPort.ReadCOM(150)
             If iByteNumbers <= 0 Then
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             Else
                 TotalString = m_CommPort.InputStreamString
                 TotalString = TotalString.Substring(0, iByteNumbers)
@@ -169,11 +169,11 @@ Partial Public Class frm_LCIC_4CH_CALIB
                     LED_Chan1Wgt.Text = CSng(Words(0)).ToString("0.00")
                     LED_Chan2Wgt.Text = CSng(Words(1)).ToString(sResolution_Format)
                 Else
-                    System.Diagnostics.Debugger.Break()
+                    If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
                 End If
             End If
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             Ret_str = "" & HH & ":" & LPad_str & mm
             Return Ret_str
         Catch err As Exception
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
         End Try
     End Function
 
@@ -277,7 +277,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
 
             Return strOut
         Catch err As Exception
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
         End Try
     End Function
 
@@ -521,16 +521,16 @@ Partial Public Class frm_LCIC_4CH_CALIB
             iByteNumbers = m_CommPort.ReadCOM(5)
 
             If iByteNumbers <= 0 Then
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             Else
                 inputStreamString = m_CommPort.InputStreamString
                 If inputStreamString.IndexOf("l") <> 0 Then
-                    System.Diagnostics.Debugger.Break()
+                    If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
                 End If
                 Delay(11)
             End If
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
         Delay(1111)
         ExitToGenMode()
@@ -552,7 +552,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
             iByteNumbers = m_CommPort.ReadCOM(5)
 
             If iByteNumbers <= 0 Then
-                System.Diagnostics.Debugger.Break()
+                If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
             Else
                 inputStreamString = m_CommPort.InputStreamString
                 If inputStreamString.IndexOf("ms=") >= 0 Then
@@ -560,7 +560,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 Delay(11)
             End If
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
 
 
@@ -583,7 +583,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
                 Dim sResponse As String = m_CommPort.InputStreamString
             End If
         Catch ex As Exception
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
         End Try
 
     End Sub

@@ -460,6 +460,7 @@ GAIN_SIM_Skipped:
             If txtGAIN_Text_Old <> CSng(Gain_Final) Then Write_LCIC_WIM_6(sW7_Gain_CH(giCurChan) & Gain_Final & vbCr, sA7_Gain_CH(giCurChan), LBLWork, "0.0000000000", DataToReturn, ProgressBar1)
         Catch ex As Exception
             Add_to_LogFile(" Do_CALIBEASY_Part2of2() ex" & ex.Message)
+            Throw
         End Try
     End Sub
     ''' <summary>

@@ -49,6 +49,7 @@ Partial Public Class frm_LCIC_4CH_CALIB
         End If
 
         Dim iResponseLength As Int32
+        Dim iCount As Integer
 TryMe:
         sResponse = ""
         If Get_Response_From_LCIC(R_command, 25 + CharCntr, sResponse) = False Then
@@ -97,8 +98,8 @@ TryMe:
                 Exit Sub
             End If
 
-            ipos_pos += 1
-            If ipos_pos >= 10 Then
+            iCount += 1
+            If iCount >= 10 Then
                 Dim iExistWimCow As Integer
                 ' Result 1 retries the read, 0 ends the application, anything else tries to leave
                 ' Cow-mode the same way.
@@ -120,8 +121,8 @@ TryMe:
                 MessageBox.Show("Error reading", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
-            ' Loops back with no retry count; it ends on a reply that echoes the address, a "Cow"
-            ' reply, a failed Get_Response_From_LCIC, or a mode-exit result.
+            ' Loops back; it ends on a reply that echoes the address, a "Cow" reply, a failed
+            ' Get_Response_From_LCIC, or after ten other replies on the mode-exit result.
             GoTo TryMe
         End If
     End Sub

@@ -634,7 +634,10 @@ LoopRestart_2:
 			Flag_User_Clicked_save_Lib = False
 			Progress_Bar1.Visible = False
 		Catch ex As Exception
-			Stop
+			' Register 0 is set back to 0 and Try_Save_To_Bord reports the failure.
+			btnLibrary.Enabled = True
+			Call Write_LCIC_WIM_6("W0" + vbCr + "0" + vbCr, "0", LBLWork, "000000", sTmpVar40Char, Progress_Bar1)
+			Throw
 		End Try
 
 	End Sub

@@ -234,10 +234,10 @@ Partial Public Class A2d_Weight
                         sVer_Str = sReadString.Substring(iPos + 9, iPos1 - iPos - 9)
                         Me.Text = cAppName & "-V1.06, Controller-Version " & sVer_Str
                     Else
-                        Stop
+                        If Debugger.IsAttached Then Stop
                     End If
                 Else
-                    Stop
+                    If Debugger.IsAttached Then Stop
                 End If
             End If
         Catch ex As Exception
@@ -278,10 +278,10 @@ Partial Public Class A2d_Weight
                             Do_new_report()
                         End If
                     Else
-                        Stop
+                        If Debugger.IsAttached Then Stop
                     End If
                 Else
-                    Stop
+                    If Debugger.IsAttached Then Stop
                 End If
             End If
         Catch ex As Exception

@@ -325,6 +325,7 @@ Partial Public Class A2d_Weight
                 i = i + 1
             Loop While i < 256
 
+            iSize = sWinDirectory.Length
             GlobalConsts.GetWindowsDirectory(sWinDirectory, iSize)
             i = sWinDirectory.IndexOf(Chr(0))
             sWinDirectory = sWinDirectory.Substring(0, i)
@@ -332,12 +333,14 @@ Partial Public Class A2d_Weight
             Dim AnotherFPath As String = sWinDirectory & "\System32\Drivers\FTSER2K.SYS"
             Dim WHD_File_Path As String = sWinDirectory & "\System32\Drivers\FTD2XX.SYS"
 
-            ' "COM" is returned only when FTSER2K.SYS exists. "NONE" makes the caller ask whether
-            ' to use the serial port only.
+            ' "COM" when FTSER2K.SYS exists, else "USB" when FTD2XX.SYS does. "NONE" makes the
+            ' caller ask whether to use the serial port only.
             If System.IO.File.Exists(AnotherFPath) Then
                 Detected_Driver = " (detected: VCP (Virtual COM Port) Driver)"
                 Me.Text = Me.Text & Detected_Driver
                 Return "COM"
+            ElseIf System.IO.File.Exists(WHD_File_Path) Then
+                Return "USB"
             Else
                 Return "NONE"
             End If

@@ -754,8 +754,8 @@ Public Class FrmDataLoggerParameters
         End If
 
         ' The full check runs only while the counter is 0. The min box is checked only if its max
-        ' passed. A failing min exits before the increment, so that pair is checked again on each
-        ' 1000 ms tick.
+        ' passed. A failing graph max or min exits before the increment, so that pair is checked
+        ' again on each 1000 ms tick.
         If TimerDLCounter = 0 Then
             Call TextBox_TextChanged(TxtGraphMaxWgt, fGraph_MaxWgt_Min, fGraph_MaxWgt_Max)
             If Flag_CheckValidLimits Then
@@ -763,6 +763,7 @@ Public Class FrmDataLoggerParameters
                 TimerDLCounter = 0
                 If Flag_CheckValidLimits = False Then Exit Sub
             End If
+            If Flag_CheckValidLimits = False Then Exit Sub
             Call TextBox_TextChanged(txtLogMax, fLog_MaxWgt_Min, fLog_MaxWgt_Max)
             If Flag_CheckValidLimits Then
                 Call TextBox_TextChanged(txtLogMin, fLog_MinWgt_Min, fLog_MinWgt_Max)

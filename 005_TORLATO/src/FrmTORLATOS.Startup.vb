@@ -587,13 +587,15 @@ Loop_All_PORTS:
             s_DirToDriver2K = ssWinDirPath & "\System32\Drivers\FTSER2K.SYS"
             s_DirToDriverXP = ssWinDirPath & "\System32\Drivers\FTD2XX.SYS"
 
-            ' Only FTSER2K.SYS is checked. Its presence yields "COM", otherwise "NONE".
+            ' FTSER2K.SYS yields "COM", else FTD2XX.SYS "USB", otherwise "NONE".
             If System.IO.File.Exists(s_DirToDriver2K) Then
 
                 Detected_Driver = " (detected: VCP (Virtual COM Port) Driver)"
                 Me.Text = Me.Text & Detected_Driver
                 sResultXP = "COM"
 
+            ElseIf System.IO.File.Exists(s_DirToDriverXP) Then
+                sResultXP = "USB"
             Else
                 sResultXP = "NONE"
             End If

@@ -114,6 +114,7 @@ Partial Public Class FrmTORLATOS
             ' Refreshed after the file is closed so the button reflects the file just written.
             btnLibrary.Enabled = GlobalConsts.Library_File_Exists()
         Catch exp As Exception
+            FileClose(fileno)
             Stop
             If exp.Message.LastIndexOf("is being used by another process.") >= 0 Then
                 Stop

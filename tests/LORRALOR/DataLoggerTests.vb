@@ -97,6 +97,17 @@ Public Class DataLoggerTests
     End Sub
 
     <Fact>
+    Public Sub Job1_a_graph_maximum_out_of_range_in_the_file_stays_refused_beside_a_valid_log_maximum()
+        File.WriteAllText(Path.Combine(mRun, "DataLoggerParameters.txt"), "TxtGraphMaxWgt_Text: 60000" & vbCrLf)
+        Dim master As FrmDataLogger = Start_Program(105000)
+        master.MenuDataLoggerParam.PerformClick()
+        Dim f As FrmDataLoggerParameters = Opened(Of FrmDataLoggerParameters)()
+        Delay(2500)
+        Assert.Equal("Value out of range [1, 50000]", f.LbLErr_Msg.Text)
+        Assert.False(f.btnSave2fileDLconfig.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub Job2_the_weight_is_logged_each_period_and_marked_by_the_rule()
         Dim master As FrmDataLogger = Start_Program(105000)
         master.TxtSamplingRate_sec_Text = "0.05"

@@ -206,4 +206,16 @@ Public Class VelnerioToolTests
         If bRefused Then Assert.StartsWith("The slope produced by the yellowed row", mBoxes(0))
     End Sub
 
+    <Fact>
+    Public Sub Rule_the_graph_button_draws_a_marker_on_each_point_of_a_table_size_raised_after_load()
+        Using g As New Lab
+            g.Show()
+            Dim Marker As Func(Of Integer, Control) = Function(i) g.GrGraph.Controls.Find("LbLWgtPoints" & i, False).FirstOrDefault()
+            Assert.True(Until(Function() Marker(6).Visible, 5000))
+            g.txtTableSizeUser.Text = "8"
+            g.btnShowGraph.PerformClick()
+            Assert.True(Until(Function() Marker(8) IsNot Nothing AndAlso Marker(8).Visible, 5000))
+        End Using
+    End Sub
+
 End Class
