@@ -761,7 +761,6 @@ Public Class FrmDataLoggerParameters
             If Flag_CheckValidLimits Then
                 Call TextBox_TextChanged(TxtGraphMinWgt, fGraph_MinWgt_Min, fGraph_MinWgt_Max)
                 TimerDLCounter = 0
-                If Flag_CheckValidLimits = False Then Exit Sub
             End If
             If Flag_CheckValidLimits = False Then Exit Sub
             Call TextBox_TextChanged(txtLogMax, fLog_MaxWgt_Min, fLog_MaxWgt_Max)
